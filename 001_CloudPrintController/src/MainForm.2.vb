@@ -1,0 +1,11 @@
+Imports System.ServiceProcess
+Imports System.Threading
+
+Partial Public Class MainForm
+    Inherits System.Windows.Forms.Form
+
+#Region " Windows Form Designer generated code "
+
+#End Region
+
+End Class
