@@ -78,7 +78,7 @@ Partial Module Main
             'check for next day
             If ArchiveDownloaded Or ArchiveSubmitted Then
                 If Not DateDiff(DateInterval.Day, PollingLoopStartTime, Now()) = 0 Then
-                    ThreadPool.QueueUserWorkItem(New WaitCallback(AddressOf SyncLogsThread))
+                    ThreadPool.QueueUserWorkItem(New WaitCallback(AddressOf DeleteArchivedJobsThread))
                     If Tracing() Then ReportThreads()
                 End If
             End If
@@ -87,7 +87,7 @@ Partial Module Main
                 JobTrackingCounter += 1
                 If JobTrackingCounter > JobTrackingInterval Then
                     If SubmittedJobs.Count <> 0 Then
-                        ThreadPool.QueueUserWorkItem(New WaitCallback(AddressOf UpdateJobList))
+                        ThreadPool.QueueUserWorkItem(New WaitCallback(AddressOf CheckTrackedJobs))
                         If Tracing() Then ReportThreads()
                     End If
                     JobTrackingCounter = 0

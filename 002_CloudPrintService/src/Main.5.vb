@@ -14,7 +14,6 @@ Imports System.Threading
 
 
 Partial Module Main
-    Public Property GCP As Interfaces
 
     Public Sub SubmitJobV2(ByVal Printer As GoogleCloudPrint.GCPPrinter, ByVal Job As GoogleCloudPrint.Job, ByVal Parms As JobParms)
         ' Starts empty so the failure messages can be built even when reading the printer throws.
@@ -81,7 +80,7 @@ Partial Module Main
                 End If
             End If
 
-            If Parms.Collate = SpoolfileReader.DevMode.DM_COLLATE.DMCOLLATE_TRUE Then
+            If Parms.Collate = SpoolfileReader.DevMode.DM_COLLATE.[TRUE] Then
                 Job.CloudTicket.print.SetCollate(True)
             Else
                 Job.CloudTicket.print.SetCollate(False)
@@ -89,10 +88,10 @@ Partial Module Main
 
             ' DMDUP_HORIZONTAL maps to SHORT_EDGE. Every value other than simplex or horizontal,
             ' including unknown ones, falls to LONG_EDGE.
-            If Parms.Duplex = SpoolfileReader.DevMode.DM_DUPLEX.DMDUP_SIMPLEX Then
+            If Parms.Duplex = SpoolfileReader.DevMode.DM_DUPLEX.SIMPLEX Then
                 Job.CloudTicket.print.SetDuplex(DeviceDescription.DuplexOption.DuplexType.NO_DUPLEX)
 
-            ElseIf Parms.Duplex = SpoolfileReader.DevMode.DM_DUPLEX.DMDUP_HORIZONTAL Then
+            ElseIf Parms.Duplex = SpoolfileReader.DevMode.DM_DUPLEX.HORIZONTAL Then
                 Job.CloudTicket.print.SetDuplex(DeviceDescription.DuplexOption.DuplexType.SHORT_EDGE)
 
             Else
@@ -113,35 +112,35 @@ Partial Module Main
             Next
             ' Colour values other than monochrome or colour leave the ticket's colour unset.
             Select Case Parms.Color
-                Case SpoolfileReader.DevMode.DM_COLOR.DMCOLOR_MONOCHROME
+                Case SpoolfileReader.DevMode.DM_COLOR.MONOCHROME
                     Job.CloudTicket.print.SetColor(DeviceDescription.ColorOption.ColorType.STANDARD_MONOCHROME, MonoVID)
 
-                Case SpoolfileReader.DevMode.DM_COLOR.DMCOLOR_COLOR
+                Case SpoolfileReader.DevMode.DM_COLOR.COLOR
                     Job.CloudTicket.print.SetColor(DeviceDescription.ColorOption.ColorType.STANDARD_COLOR, ColorVID)
             End Select
 
             ' Booklet order sets neither value; only CPfW printers receive it, as a binding item
             ' below.
-            If Parms.PageOrder = SpoolfileReader.EMFSpoolfileReader.PageOrderFlags.None Then
+            If Parms.PageOrder = SpoolfileReader.EMFSpoolfileReader.PageOrderFlags.NORMAL_PRINT Then
                 Job.CloudTicket.print.SetReverse(False)
             End If
-            If Parms.PageOrder = SpoolfileReader.EMFSpoolfileReader.PageOrderFlags.Reverse Then
+            If Parms.PageOrder = SpoolfileReader.EMFSpoolfileReader.PageOrderFlags.REVERSE_PRINT Then
                 Job.CloudTicket.print.SetReverse(True)
             End If
 
             If Printer.ProxyName = "CPfW" Then
 
                 Select Case Parms.Quality
-                    Case SpoolfileReader.DevMode.DM_QUALITY.DMRES_DRAFT
+                    Case SpoolfileReader.DevMode.DM_QUALITY.DRAFT
                         Job.CloudTicket.print.AddVendorTicketItem("psk:PageOutputQuality", "psk:Draft")
 
-                    Case SpoolfileReader.DevMode.DM_QUALITY.DMRES_HIGH
+                    Case SpoolfileReader.DevMode.DM_QUALITY.HIGH
                         Job.CloudTicket.print.AddVendorTicketItem("psk:PageOutputQuality", "psk:High")
 
-                    Case SpoolfileReader.DevMode.DM_QUALITY.DMRES_LOW
+                    Case SpoolfileReader.DevMode.DM_QUALITY.LOW
                         Job.CloudTicket.print.AddVendorTicketItem("psk:PageOutputQuality", "psk:Default")
 
-                    Case SpoolfileReader.DevMode.DM_QUALITY.DMRES_MEDIUM
+                    Case SpoolfileReader.DevMode.DM_QUALITY.MEDIUM
                         Job.CloudTicket.print.AddVendorTicketItem("psk:PageOutputQuality", "psk:Normal")
 
                     Case Else
@@ -154,36 +153,36 @@ Partial Module Main
                 If Parms.PagesPerSide > 1 Then
                     Job.CloudTicket.print.AddVendorTicketItem("psk:PagesPerSheet", Parms.PagesPerSide.ToString)
                     Select Case Parms.NupDirection
-                        Case SpoolfileReader.EMFSpoolfileReader.NupDirection.NegRightDown
+                        Case SpoolfileReader.EMFSpoolfileReader.NupDirection.DOWN_THEN_LEFT
                             Job.CloudTicket.print.AddVendorTicketItem("psk:PresentationDirection", "BottomLeft")
-                        Case SpoolfileReader.EMFSpoolfileReader.NupDirection.NegDownRight
+                        Case SpoolfileReader.EMFSpoolfileReader.NupDirection.DOWN_THEN_RIGHT
                             Job.CloudTicket.print.AddVendorTicketItem("psk:PresentationDirection", "BottomRight")
-                        Case SpoolfileReader.EMFSpoolfileReader.NupDirection.NegDownLeft
+                        Case SpoolfileReader.EMFSpoolfileReader.NupDirection.LEFT_THEN_DOWN
                             Job.CloudTicket.print.AddVendorTicketItem("psk:PresentationDirection", "LeftBottom")
-                        Case SpoolfileReader.EMFSpoolfileReader.NupDirection.NegLeftDown
+                        Case SpoolfileReader.EMFSpoolfileReader.NupDirection.RIGHT_THEN_DOWN
                             Job.CloudTicket.print.AddVendorTicketItem("psk:PresentationDirection", "RightBottom")
                     End Select
-                    If Parms.Border = SpoolfileReader.EMFSpoolfileReader.BorderFlags.PutBorders Then
+                    If Parms.Border = SpoolfileReader.EMFSpoolfileReader.BorderFlags.BORDER_PRINT Then
                         Job.CloudTicket.print.AddVendorTicketItem("ns0000:Borders", "ns0000:On")
                     End If
                 End If
 
-                If Parms.PageOrder = SpoolfileReader.EMFSpoolfileReader.PageOrderFlags.Booklet Then
+                If Parms.PageOrder = SpoolfileReader.EMFSpoolfileReader.PageOrderFlags.BOOKLET_PRINT Then
                     Job.CloudTicket.print.AddVendorTicketItem("psk:JobBindAllDocuments", "psk:Booklet")
                 End If
 
                 ' DMTT_SUBDEV adds font substitution here and then also falls to Case Else below,
                 ' so it is sent with PageTrueTypeFontMode Automatic.
-                If Parms.TToption = SpoolfileReader.DevMode.DM_TTOption.DMTT_SUBDEV Then
+                If Parms.TToption = SpoolfileReader.DevMode.DM_TTOption.SUBDEV Then
                     Job.CloudTicket.print.AddVendorTicketItem("psk:PageDeviceFontSubstitution", "psk:On")
                 End If
 
                 Select Case Parms.TToption
-                    Case SpoolfileReader.DevMode.DM_TTOption.DMTT_BITMAP
+                    Case SpoolfileReader.DevMode.DM_TTOption.BITMAP
                         Job.CloudTicket.print.AddVendorTicketItem("psk:PageTrueTypeFontMode", "psk:RenderAsBitmap")
-                    Case SpoolfileReader.DevMode.DM_TTOption.DMTT_DOWNLOAD
+                    Case SpoolfileReader.DevMode.DM_TTOption.DOWNLOAD
                         Job.CloudTicket.print.AddVendorTicketItem("psk:PageTrueTypeFontMode", "psk:DownloadAsNativeTrueTypeFont")
-                    Case SpoolfileReader.DevMode.DM_TTOption.DMTT_DOWNLOAD_OUTLINE
+                    Case SpoolfileReader.DevMode.DM_TTOption.OUTLINE
                         Job.CloudTicket.print.AddVendorTicketItem("psk:PageTrueTypeFontMode", "psk:DownloadAsOutlineFont")
                     Case Else
                         Job.CloudTicket.print.AddVendorTicketItem("psk:PageTrueTypeFontMode", "psk:Automatic")

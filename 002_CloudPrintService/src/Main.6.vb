@@ -223,9 +223,9 @@ Partial Module Main
                     PJ = New JobParms(PrinterId, MessageFrom)
                     PJ.DeleteFile = True
                     If Spl2Xps = True Then
-                        SPL2XPSTXT(PJ)
+                        PrinterUtil.SPL2XPSTXT(PJ)
                     Else
-                        SPL2PDFTXT(PJ)
+                        PrinterUtil.SPL2PDFTXT(PJ)
                     End If
                     SubmitJob(PJ)
                     Continue While

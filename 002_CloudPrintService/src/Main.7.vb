@@ -125,13 +125,13 @@ Partial Module Main
         Public PaperSizeWidthMicrons As Integer
         Public PaperSizeHeightMicrons As Integer
         Public FromSPL As Boolean
-        Public Duplex As DevMode.DM_DUPLEX = DevMode.DM_DUPLEX.DMDUP_SIMPLEX
-        Public Collate As DevMode.DM_COLLATE = DevMode.DM_COLLATE.DMCOLLATE_FALSE
-        Public Color As DevMode.DM_COLOR = DevMode.DM_COLOR.DMCOLOR_COLOR
-        Public Source As DevMode.DM_SOURCE = DevMode.DM_SOURCE.DMBIN_AUTO
-        Public Quality As DevMode.DM_QUALITY = DevMode.DM_QUALITY.DMRES_MEDIUM
-        Public TToption As DevMode.DM_TTOption = DevMode.DM_TTOption.DMTT_DOWNLOAD
-        Public Nup As DevMode.DM_NUP = DevMode.DM_NUP.DMNUP_SYSTEM
+        Public Duplex As DevMode.DM_DUPLEX = DevMode.DM_DUPLEX.SIMPLEX
+        Public Collate As DevMode.DM_COLLATE = DevMode.DM_COLLATE.[FALSE]
+        Public Color As DevMode.DM_COLOR = DevMode.DM_COLOR.COLOR
+        Public Source As DevMode.DM_SOURCE = DevMode.DM_SOURCE.AUTO
+        Public Quality As DevMode.DM_QUALITY = DevMode.DM_QUALITY.MEDIUM
+        Public TToption As DevMode.DM_TTOption = DevMode.DM_TTOption.DOWNLOAD
+        Public Nup As DevMode.DM_NUP = DevMode.DM_NUP.SYSTEM
         Property Zoom As Integer
             Set(value As Integer)
                 ' Zero or negative values fall back to 100.
@@ -144,10 +144,10 @@ Partial Module Main
         End Property
         Public _Zoom As Integer = 100
         Public PagesPerSide As Integer = 1
-        Public Border As EMFSpoolfileReader.BorderFlags = EMFSpoolfileReader.BorderFlags.NoBorder
+        Public Border As EMFSpoolfileReader.BorderFlags = EMFSpoolfileReader.BorderFlags.NO_BORDER_PRINT
         Public Booklet As EMFSpoolfileReader.BookletFlags
-        Public NupDirection As EMFSpoolfileReader.NupDirection = EMFSpoolfileReader.NupDirection.bottomtoright
-        Public PageOrder As EMFSpoolfileReader.PageOrderFlags = EMFSpoolfileReader.PageOrderFlags.rightleft
+        Public NupDirection As EMFSpoolfileReader.NupDirection = EMFSpoolfileReader.NupDirection.DOWN_THEN_RIGHT
+        Public PageOrder As EMFSpoolfileReader.PageOrderFlags = EMFSpoolfileReader.PageOrderFlags.NORMAL_PRINT
         Public Resolution As Integer
         Public PageCount As Integer
         Public ByteCount As Integer

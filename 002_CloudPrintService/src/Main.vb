@@ -191,7 +191,7 @@ Partial Module Main
     ''' </summary>
     Public Sub StateMachine(ByVal ServiceMain As ServiceMain)
         Dim sError As String
-        ' Keeps CheckStartUp to the first pass through ConfigureJabber, even if a later re-login
+        ' Keeps CheckStartUp to the first pass through CheckStartUP, even if a later re-login
         ' leads back to that state.
         Dim bFirstTime As Boolean = True
 
@@ -211,13 +211,13 @@ Partial Module Main
                     ' tell a first login from a re-login.
                     Case ProgramStates.CloudPrintLogin, ProgramStates.CloudPrintReLogin
                         ProgramState = CloudPrintLogin(ProgramState)
-                    Case ProgramStates.GetPrinters
+                    Case ProgramStates.GetLocalPrinters
                         ProgramState = GetPrinters()
-                    Case ProgramStates.MatchPrintersToCloudPrint
+                    Case ProgramStates.MatchPrinters
                         ProgramState = MatchPrintersToCloudPrint()
                     Case ProgramStates.StartDirectoryMonitoring
                         ProgramState = StartDirectoryMonitoring()
-                    Case ProgramStates.ConfigureJabber
+                    Case ProgramStates.CheckStartUP
                         If bFirstTime Then
                             CheckStartUp()
                             bFirstTime = False
@@ -243,12 +243,12 @@ Partial Module Main
                         End If
                     ' Sleep never moves to another state here. It repeats until ProgramState is
                     ' changed from outside this loop, and each pass clears AlarmActive.
-                    Case ProgramStates.Sleep
+                    Case ProgramStates.Paused
                         If Tracing Then MyTrace(TraceLevel.Verbose, "sleeping...")
                         AlarmActive = False
                         EWH.WaitOne(PollingInterval)
                         If Tracing Then MyTrace(TraceLevel.Verbose, "awake...")
-                    Case ProgramStates.Shutdown
+                    Case ProgramStates.StartShutdown
                         ProgramState = Shutdown()
                     Case Else
                         ' An unknown state lands in the general Catch below and is reported as a

@@ -698,7 +698,7 @@ Public Class PrinterUtil
 
         ' Only landscape is set here. The page loop below sets the orientation again for every
         ' page.
-        If spl.DevMode.Orientation = SpoolfileReader.DevMode.DM_ORIENTATION.DMORIENT_LANDSCAPE Then
+        If spl.DevMode.Orientation = SpoolfileReader.DevMode.DM_ORIENTATION.LANDSCAPE Then
             Parms.Orientation = Main.PageOrientation.Landscape
         End If
 
@@ -754,7 +754,7 @@ Public Class PrinterUtil
 
                 ' Landscape swaps paper width and height. For example, a 5100x6600 px paper at
                 ' scale 0.5 gives a 2550x3300 PDF page, which is 8.5x11 in at 300.
-                If spl.DevMode.Orientation = SpoolfileReader.DevMode.DM_ORIENTATION.DMORIENT_PORTRAIT Then
+                If spl.DevMode.Orientation = SpoolfileReader.DevMode.DM_ORIENTATION.PORTRAIT Then
                     Parms.Orientation = Main.PageOrientation.Portrait
                     pdfdoc.PageWidth = spl.DevMode.PaperWidthPixels() * resolutionscale
                     pdfdoc.PageHeight = spl.DevMode.PaperHeightPixels() * resolutionscale
@@ -772,7 +772,7 @@ Public Class PrinterUtil
                 ' pixels, turned into inches and then into MaxResolution units. This assumes the
                 ' printable frame is centered. For example, (5100 - 4800) / 600 / 2 * 300 = 75.
                 ' Negative values are clamped to 0.
-                If spl.DevMode.Orientation = SpoolfileReader.DevMode.DM_ORIENTATION.DMORIENT_PORTRAIT Then
+                If spl.DevMode.Orientation = SpoolfileReader.DevMode.DM_ORIENTATION.PORTRAIT Then
                     xhardmargin = ((spl.DevMode.PaperWidthPixels() - spoolpage.Header.WidthPx()) / emfresolution / 2) * MaxResolution
                     yhardmargin = ((spl.DevMode.PaperHeightPixels() - spoolpage.Header.HeightPx()) / emfresolution / 2) * MaxResolution
                 Else
@@ -996,7 +996,7 @@ Public Class PrinterUtil
         Parms.Border = spl.PrintJobNupBorder
         Parms.Resolution = spl.DevMode.Resolution
 
-        If spl.DevMode.Orientation = SpoolfileReader.DevMode.DM_ORIENTATION.DMORIENT_LANDSCAPE Then
+        If spl.DevMode.Orientation = SpoolfileReader.DevMode.DM_ORIENTATION.LANDSCAPE Then
             Parms.Orientation = Main.PageOrientation.Landscape
         End If
 
@@ -1032,7 +1032,7 @@ Public Class PrinterUtil
                 If Tracing Then MyTrace(TraceLevel.Info, "        pageres=" & emfresolution.ToString & ";maxres=" & MaxResolution.ToString & ";scalefactor=" & resolutionscale.ToString, 0)
                 If Tracing Then MyTrace(TraceLevel.Info, " emfpagewidthpx=" & spoolpage.MetaFile.Width.ToString & ";emfpageheightpx=" & spoolpage.MetaFile.Height.ToString, 0)
 
-                If spl.DevMode.Orientation = SpoolfileReader.DevMode.DM_ORIENTATION.DMORIENT_PORTRAIT Then
+                If spl.DevMode.Orientation = SpoolfileReader.DevMode.DM_ORIENTATION.PORTRAIT Then
                     Parms.Orientation = Main.PageOrientation.Portrait
                     Pagewidth = spl.DevMode.PaperWidthPixels() * resolutionscale
                     pageheight = spl.DevMode.PaperHeightPixels() * resolutionscale

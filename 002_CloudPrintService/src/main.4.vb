@@ -367,13 +367,13 @@ Partial Module Main
 
                 SO.AddScoredProperty("psk:PagesPerSheet", Parms.PagesPerSide.ToString)
                 Select Case Parms.NupDirection
-                    Case NupDirection.BottomLeft
+                    Case NupDirection.DOWN_THEN_LEFT
                         SO.AddScoredProperty("psk:PresentationDirection", "BottomLeft")
-                    Case NupDirection.BottomRight
+                    Case NupDirection.DOWN_THEN_RIGHT
                         SO.AddScoredProperty("psk:PresentationDirection", "BottomRight")
-                    Case NupDirection.LeftBottom
+                    Case NupDirection.LEFT_THEN_DOWN
                         SO.AddScoredProperty("psk:PresentationDirection", "LeftBottom")
-                    Case NupDirection.RightBottom
+                    Case NupDirection.RIGHT_THEN_DOWN
                         SO.AddScoredProperty("psk:PresentationDirection", "RightBottom")
                 End Select
 

@@ -50,17 +50,17 @@ Namespace GoogleCloudPrint
 
                     ' Each setting is written both to the System.Drawing PrinterSettings and to
                     ' this System.Printing PrintTicket, so either one can drive the print.
-                    JobTicket = New Printing.PrintTicket()
+                    JobTicket = New System.Printing.PrintTicket()
 
                     If Tracing Then MyTrace(TraceLevel.Info, "    cticket.orientation=" & CloudTicket.print.GetOrientation.ToString, 0)
                     ' Every orientation other than LANDSCAPE, including automatic, maps to
                     ' portrait.
                     If CloudTicket.print.GetOrientation = DeviceDescription.OrientationOption.OrientationType.LANDSCAPE Then
                         PrinterSettings.DefaultPageSettings.Landscape = True
-                        JobTicket.PageOrientation = PageOrientation.Landscape
+                        JobTicket.PageOrientation = System.Printing.PageOrientation.Landscape
                     Else
                         PrinterSettings.DefaultPageSettings.Landscape = False
-                        JobTicket.PageOrientation = PageOrientation.Portrait
+                        JobTicket.PageOrientation = System.Printing.PageOrientation.Portrait
                     End If
 
                     ' Copies are capped at the driver's maximum. The capped value is written back
@@ -77,22 +77,22 @@ Namespace GoogleCloudPrint
                     Select Case CloudTicket.print.GetDuplex
                         Case DeviceDescription.DuplexOption.DuplexType.NO_DUPLEX
                             PrinterSettings.Duplex = Drawing.Printing.Duplex.Simplex
-                            JobTicket.Duplexing = Printing.Duplexing.OneSided
+                            JobTicket.Duplexing = System.Printing.Duplexing.OneSided
                         Case DeviceDescription.DuplexOption.DuplexType.LONG_EDGE
                             PrinterSettings.Duplex = Drawing.Printing.Duplex.Vertical
-                            JobTicket.Duplexing = Printing.Duplexing.TwoSidedLongEdge
+                            JobTicket.Duplexing = System.Printing.Duplexing.TwoSidedLongEdge
                         Case DeviceDescription.DuplexOption.DuplexType.SHORT_EDGE
                             PrinterSettings.Duplex = Drawing.Printing.Duplex.Horizontal
-                            JobTicket.Duplexing = Printing.Duplexing.TwoSidedShortEdge
+                            JobTicket.Duplexing = System.Printing.Duplexing.TwoSidedShortEdge
                     End Select
 
                     If Tracing Then MyTrace(TraceLevel.Info, "      cticket.collation=" & CloudTicket.print.GetCollation.ToString, 0)
                     If CloudTicket.print.GetCollation Then
                         PrinterSettings.Collate = True
-                        JobTicket.Collation = Printing.Collation.Collated
+                        JobTicket.Collation = System.Printing.Collation.Collated
                     Else
                         PrinterSettings.Collate = False
-                        JobTicket.Collation = Printing.Collation.Uncollated
+                        JobTicket.Collation = System.Printing.Collation.Uncollated
                     End If
 
                     ' The media name lookup runs only when tracing is on, so with tracing off the
@@ -128,13 +128,13 @@ Namespace GoogleCloudPrint
                     If Main.ForcePaperSize = 0 Then
 
                         PrinterSettings.DefaultPageSettings.PaperSize = New Printing.PaperSize(pname, w_1_100_inch, h_1_100_inch)
-                        JobTicket.PageMediaSize = New Printing.PageMediaSize(w_1_96_inch, h_1_96_inch)
+                        JobTicket.PageMediaSize = New System.Printing.PageMediaSize(w_1_96_inch, h_1_96_inch)
 
                     Else
                         If Tracing Then MyTrace(TraceLevel.Info, "         forcepapersize=" & Main.ForcePaperSize.ToString, 0)
                         PrinterSettings.DefaultPageSettings.PaperSize = New Drawing.Printing.PaperSize
                         PrinterSettings.DefaultPageSettings.PaperSize.RawKind = Main.ForcePaperSize
-                        JobTicket.PageMediaSize = New Printing.PageMediaSize(CType(Main.ForcePaperSize, System.Printing.PageMediaSizeName))
+                        JobTicket.PageMediaSize = New System.Printing.PageMediaSize(CType(Main.ForcePaperSize, System.Printing.PageMediaSizeName))
                     End If
 
                     If Tracing Then MyTrace(TraceLevel.Info, "      cticket.pageorder=" & CloudTicket.print.GetReverse.ToString, 0)

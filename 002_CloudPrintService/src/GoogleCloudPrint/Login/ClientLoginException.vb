@@ -96,7 +96,7 @@ Public Class ClientLoginException
                 Return "Account Disabled"
             Case ClientLoginErrorCode.CaptchaRequired
                 Return "Captcha Required"
-            Case ClientLoginErrorCode.InvalidEmailPassword
+            Case ClientLoginErrorCode.LoginOrPasswordInvalid
                 Return "Login or Password Invalid"
             Case ClientLoginErrorCode.NotVerified
                 Return "Account Not Verified"
