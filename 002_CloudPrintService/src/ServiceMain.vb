@@ -32,6 +32,7 @@ Public Class ServiceMain
             Dim key As Microsoft.Win32.RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\" & Util.AssemblyCompany() & "\" & Util.AssemblyTitle(False))
             If key IsNot Nothing Then
                 TraceFlag.Level = CType(CInt(key.GetValue("Trace", 0)), TraceLevel)
+                Tracing = TraceFlag.Level <> TraceLevel.Off
                 key.Close()
             End If
         Catch ex As Exception

@@ -65,6 +65,26 @@ Partial Module Util
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Asks the web service for the newest version in the background (the controller does it
+    ''' when it starts with Windows). The reply is "updateseq;download url;message"; a newer
+    ''' version is told in the event log.
+    ''' </summary>
+    Public Sub CheckVersionNoWait()
+        Dim Fields As Specialized.NameValueCollection = WebServiceFields()
+        ThreadPool.QueueUserWorkItem(Sub()
+                                         Try
+                                             Dim Reply() As String = WebServiceRequest("CheckVersion", Fields).Split({";"c}, 3)
+                                             If Tracing() Then MyTrace(TraceLevel.Info, "version=" & String.Join(";", Reply))
+                                             If Reply.Length = 3 AndAlso Val(Reply(0)) > UpdateSeq Then
+                                                 WriteEventLog(Reply(2) & vbCrLf & Reply(1), EventLogEntryType.Information)
+                                             End If
+                                         Catch ex As Exception
+                                             MyTrace(TraceLevel.Warning, ExDesc(ex, True, True))
+                                         End Try
+                                     End Sub)
+    End Sub
+
     Public Sub ReportThreads()
         Dim worker, io As Integer
         ThreadPool.GetAvailableThreads(worker, io)
