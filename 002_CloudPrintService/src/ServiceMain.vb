@@ -52,6 +52,7 @@ Public Class ServiceMain
     ''' <summary>
     ''' StateMachine ends the process with End once it reaches ShutdownComplete, so OnStop only
     ''' has to wait for that; the wait is bounded in case the state machine has already ended.
+    ''' (Mono's ServiceBase has no RequestAdditionalTime.)
     ''' </summary>
     Protected Overrides Sub OnStop()
         If Tracing Then MyTrace(TraceLevel.Info, ProgramState.ToString, 0)
@@ -59,7 +60,6 @@ Public Class ServiceMain
         EWH.Set()
         Dim waited As Integer
         While ProgramState <> ProgramStates.ShutdownComplete AndAlso ProgramState <> ProgramStates.Abort AndAlso waited < ThreadShutdownWait + 30
-            RequestAdditionalTime(2000)
             Thread.Sleep(1000)
             waited += 1
         End While

@@ -48,8 +48,9 @@ Public Class Sorax
                     Marshal.Copy(Bgra, Row * Width * 4, Data.Scan0 + Row * Data.Stride, Width * 4)
                 Next
                 Rendered.UnlockBits(Data)
-                ' PDFium leaves unpainted areas transparent; the page is laid on white paper.
-                Dim Result As New Bitmap(Width, Height, PixelFormat.Format24bppRgb)
+                ' PDFium leaves unpainted areas transparent; the page is laid on white paper. It stays
+                ' 32 bpp: libgdiplus's RotateFlip corrupts memory on 24 bpp bitmaps.
+                Dim Result As New Bitmap(Width, Height, PixelFormat.Format32bppArgb)
                 Using g As Graphics = Graphics.FromImage(Result)
                     g.Clear(Color.White)
                     g.DrawImage(Rendered, 0, 0, Width, Height)

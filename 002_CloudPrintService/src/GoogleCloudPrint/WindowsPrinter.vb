@@ -298,7 +298,7 @@ Namespace GoogleCloudPrint
         ''' QuietPeriods holds one char per hour of the week (Monday 0:00 first): 0 none, 1 the
         ''' first half hour, 2 the second half, 3 the whole hour.
         ''' </summary>
-        Friend Shared Function IsQuietPeriod(ByVal Time As Date) As Boolean
+        Public Shared Function IsQuietPeriod(ByVal Time As Date) As Boolean
             If String.IsNullOrEmpty(QuietPeriods) OrElse QuietPeriodAction = 0 Then Return False
             Dim day As Integer = (CInt(Time.DayOfWeek) + 6) Mod 7
             Dim pos As Integer = day * 24 + Time.Hour
@@ -311,7 +311,7 @@ Namespace GoogleCloudPrint
             Return False
         End Function
 
-        Friend Shared Function IsBlackListed(ByVal Owner As String) As Boolean
+        Public Shared Function IsBlackListed(ByVal Owner As String) As Boolean
             If BlackListedUsers Is Nothing OrElse String.IsNullOrEmpty(Owner) Then Return False
             For Each user As String In BlackListedUsers
                 If user.Trim.Length > 0 AndAlso String.Compare(user.Trim, Owner, True) = 0 Then Return True
