@@ -44,7 +44,7 @@ Partial Module Main
                 Continue For
             End If
 
-            Dim GcpName As String = PrinterGCPName(PrinterName)
+            Dim GcpName As String = CreatePrinterGCPName(PrinterName, Info)
             Dim Key As RegistryKey = PrintersRegistryKey.OpenSubKey(GcpName, True)
             If Key Is Nothing Then Key = PrintersRegistryKey.CreateSubKey(GcpName, RegistryKeyPermissionCheck.ReadWriteSubTree)
             Dim wp As New WindowsPrinter(GcpName, PrinterName, Key)
@@ -86,30 +86,27 @@ Partial Module Main
     End Sub
 
     ''' <summary>
-    ''' The registry and cloud name of a spooler printer: its own name, or "share on server" for
-    ''' a "\\server\share" connection (a registry key name cannot hold "\").
+    ''' The registry and cloud name of a spooler printer, as the controller lists it: its own
+    ''' name, or "name on server" for a network printer "\\server\name" (a registry key name
+    ''' cannot hold "\").
     ''' </summary>
-    Public Function PrinterGCPName(ByVal PrinterName As String) As String
+    Public Function CreatePrinterGCPName(ByVal PrinterName As String, ByVal Info As PrinterInterOp.PRINTER_INFO_2) As String
         If PrinterName.StartsWith("\\") Then
-            Dim parts() As String = PrinterName.Substring(2).Split("\"c)
-            If parts.Length > 1 Then Return parts(1) & " on " & parts(0)
+            Dim Parts() As String = PrinterName.TrimStart("\"c).Split("\"c)
+            If Parts.Length > 1 Then Return Parts(Parts.Length - 1) & " on " & Parts(0)
         End If
-        Return PrinterName.Replace("\", "-")
+        Return PrinterName
     End Function
 
     ''' <summary>
-    ''' Ports as ExcludedPorts lists them: an entry starting with "*" matches the end of the port
-    ''' name (*.PDF), any other the start (FILE:, WebEx).
+    ''' A port is excluded when it matches an ExcludedPorts entry, which may hold wildcards
+    ''' ("*.PDF") or be the start of the port name ("FOXIT"), as in the controller's list.
     ''' </summary>
     Public Function IsExcludedPort(ByVal PortName As String) As Boolean
-        If ExcludedPrinterPorts Is Nothing OrElse String.IsNullOrEmpty(PortName) Then Return False
+        If ExcludedPrinterPorts Is Nothing OrElse PortName Is Nothing Then Return False
         For Each Port As String In ExcludedPrinterPorts
             If Port.Length = 0 Then Continue For
-            If Port.StartsWith("*") Then
-                If PortName.EndsWith(Port.Substring(1)) Then Return True
-            ElseIf PortName.StartsWith(Port) Then
-                Return True
-            End If
+            If PortName Like Port OrElse PortName.StartsWith(Port) Then Return True
         Next
         Return False
     End Function
