@@ -96,7 +96,7 @@ Partial Public Class MainForm
                     StatusMessage.Image = SmallImageList.Images("ok")
                 Case StatusMessageType.Processing
                     StatusMessage.Image = SmallImageList.Images("gear3")
-                Case StatusMessageType.None
+                Case StatusMessageType.Clear
                     StatusMessage.Image = Nothing
             End Select
 

@@ -22,8 +22,6 @@ Partial Public Class MainForm
     Public Delegate Sub _AlarmStart()
     Public Delegate Sub _MainFormVisibleChanged()
     Public Delegate Sub _SetStatusmessage(ByVal MessageType As StatusMessageType, ByVal Message As String, ByVal Control As Control)
-    Public Delegate Sub _UpdatePrinterStatus(ByVal PrinterName As String, ByVal status As String, ByVal JobCount As String, ByVal PageCount As String, ByVal ErrorCount As String)
-    Public Delegate Sub AsyncProcessMessages()
     Public Enum StatusMessageType
         Clear
         Ok

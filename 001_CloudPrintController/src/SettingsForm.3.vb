@@ -159,7 +159,8 @@ Partial Public Class SettingsForm
 
     ''' <summary>
     ''' The values are not in display order. Clear is 0, and any value not listed in
-    ''' SetStatusMessage keeps the current image but still replaces the text.
+    ''' SetStatusMessage keeps the current image but still replaces the text. Ok and Processing
+    ''' are the names SettingsForm.2.vb uses for Success and Busy.
     ''' </summary>
     Private Enum StatusMessageType As Integer
         Clear = 0
@@ -168,6 +169,8 @@ Partial Public Class SettingsForm
         [Error] = 4
         Success = 1
         Busy = 5
+        Ok = 1
+        Processing = 5
     End Enum
 
     Private Sub SetStatusMessage(ByVal MessageType As StatusMessageType, ByVal Message As String)

@@ -6,15 +6,6 @@ Imports System.Text.RegularExpressions
 Partial Public Class SettingsForm
     Inherits System.Windows.Forms.Form
 
-    Private Enum StatusMessageType
-        Clear
-        Ok
-        Info
-        Warning
-        [Error]
-        Processing
-    End Enum
-
     Private Sub SmtpFromBox_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles SmtpFromBox.Validated
         ' Validated fires only when Validating was not cancelled, so this removes a stale error.
         ClearError(sender)

@@ -49,7 +49,7 @@ Partial Module Util
             If Not String.IsNullOrEmpty(Message) Then Line &= ": " & Message
             SyncLock TraceFlag
                 If TraceListener Is Nothing Then
-                    TraceListener = New TextWriterTraceListener(MyAssembly.Location.ToLower & ".tra")
+                    TraceListener = New TextWriterTraceListener(Path.Combine(Path.GetDirectoryName(MyAssembly.Location), Path.GetFileName(MyAssembly.Location).ToLower & ".tra"))
                     Trace.Listeners.Add(TraceListener)
                 End If
                 Trace.WriteLine(Line)
@@ -125,7 +125,7 @@ Partial Module Util
     Public Function AssemblyInfoVersion() As String
         Dim Version As String = AssemblyAttribute(Of Reflection.AssemblyInformationalVersionAttribute)()?.InformationalVersion
         If String.IsNullOrEmpty(Version) Then Version = MyAssembly.GetName.Version.ToString
-        Return Version.Split("+")(0)
+        Return Version
     End Function
 
     ''' <summary>
