@@ -343,6 +343,10 @@ Module Main
         DrawPageBoundary = SystemRegistryKey.GetValue("DrawPageBoundary", False)
         If Tracing Then MyTrace(Diagnostics.TraceLevel.Info, "   pageboundary=" & DrawPageBoundary.ToString, 0)
 
+        ' The service's default for AutoLandscape is True as well.
+        AutoLandscape = SystemRegistryKey.GetValue("AutoLandscape", True)
+        If Tracing Then MyTrace(Diagnostics.TraceLevel.Info, "  autolandscape=" & AutoLandscape.ToString, 0)
+
         ScalePosition = SystemRegistryKey.GetValue("ScalePosition", 1)
         If Tracing Then MyTrace(Diagnostics.TraceLevel.Info, "  scaleposition=" & ScalePosition.ToString, 0)
 

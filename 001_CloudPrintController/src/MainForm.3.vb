@@ -11,12 +11,13 @@ Partial Public Class MainForm
             Util.MyTrace(TraceLevel.Info, "printerloadinprogress=" + PrinterLoadInProgress.ToString, 0)
         End If
 
-        ' Closing is refused while printers are still loading; the queue stop and column save
-        ' below run whether or not the close is cancelled.
+        ' Closing is refused while printers are still loading; the queue is stopped only when the
+        ' close goes ahead, and the columns are saved either way.
         If PrinterLoadInProgress Then
             e.Cancel = True
+        Else
+            MessageQueue.Stop()
         End If
-        MessageQueue.Stop()
 
         Util.SaveColumns("MainForm", PrinterList)
     End Sub

@@ -34,6 +34,9 @@ Partial Public Class MainForm
 
     ' With no RegistryValueKind, SetValue infers the kind from the runtime type of the value.
     SystemRegistryKey.SetValue("MaxResolution", MaxResolution)
+    SystemRegistryKey.SetValue("StatusPort", StatusPort, RegistryValueKind.DWord)
+    SystemRegistryKey.SetValue("PageFormattingMode", PageFormattingMode, RegistryValueKind.DWord)
+    SystemRegistryKey.SetValue("CheckForUpdates", CheckForUpdates, RegistryValueKind.DWord)
     SystemRegistryKey.SetValue("FileDirectory", FileDirectory, RegistryValueKind.String)
     SystemRegistryKey.SetValue("SubmissionDirectoryPath", SubmissionDirectoryPath, RegistryValueKind.String)
     SystemRegistryKey.SetValue("StartMinimized", StartMinimized, RegistryValueKind.DWord)
@@ -63,8 +66,8 @@ Partial Public Class MainForm
     SystemRegistryKey.SetValue("FaxServer", FaxServer, RegistryValueKind.String)
     SystemRegistryKey.SetValue("FaxCoverPage", FaxCoverPage, RegistryValueKind.String)
 
-    ' AdminEmail, the proxy password and the SMTP login and password go through EncryptString.
-    ' HttpProxyUser is stored as given.
+    ' AdminEmail, the proxy password and the SMTP login, password, from and sender go through
+    ' EncryptString, as ReadConfiguration decrypts them. HttpProxyUser is stored as given.
     SystemRegistryKey.SetValue("AdminEmail", EncryptString(AdminEmail), RegistryValueKind.String)
     SystemRegistryKey.SetValue("HttpProxyUser", HttpProxyUser)
     SystemRegistryKey.SetValue("HttpProxyPassword", EncryptString(HttpProxyPassword))
@@ -75,8 +78,8 @@ Partial Public Class MainForm
     SystemRegistryKey.SetValue("SmtpPassword", EncryptString(SmtpPassword), RegistryValueKind.String)
     SystemRegistryKey.SetValue("SmtpPort", SmtpPort, RegistryValueKind.DWord)
     SystemRegistryKey.SetValue("SmtpSSL", SmtpSSL, RegistryValueKind.DWord)
-    SystemRegistryKey.SetValue("SmtpFrom", SmtpFrom, RegistryValueKind.String)
-    SystemRegistryKey.SetValue("SmtpSender", SmtpSender, RegistryValueKind.String)
+    SystemRegistryKey.SetValue("SmtpFrom", EncryptString(SmtpFrom), RegistryValueKind.String)
+    SystemRegistryKey.SetValue("SmtpSender", EncryptString(SmtpSender), RegistryValueKind.String)
     SystemRegistryKey.SetValue("SmtpSubject", SmtpSubject, RegistryValueKind.String)
 
     SystemRegistryKey.SetValue("PrintLowPriority", PrintLowPriority, RegistryValueKind.DWord)

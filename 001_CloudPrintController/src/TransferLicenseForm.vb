@@ -66,7 +66,7 @@ Public Class TransferLicenseForm
       SystemRegistryKey.SetValue("TransferLicenseWindowLeft", Me.Location.X, RegistryValueKind.DWord)
       For I = 0 To Screen.AllScreens.Length - 1
         If Screen.AllScreens(I).DeviceName = Screen.FromControl(Me).DeviceName Then
-          SystemRegistryKey.SetValue("TransferLicenseScreen", I, RegistryValueKind.DWord)
+          SystemRegistryKey.SetValue("TransferLicenseWindowScreen", I, RegistryValueKind.DWord)
           Exit For
         End If
       Next
