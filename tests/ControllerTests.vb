@@ -1,0 +1,136 @@
+Imports System.Net
+Imports System.Reflection
+Imports CloudPrintController
+Imports Microsoft.Win32
+
+' The controller's jobs that run without its window: ReadConfiguration from the shared registry
+' key, the password cipher, the licence check and the Settings save. The key is shared with the
+' service, so every test restores the values it found.
+<Collection("Registry")>
+Public Class ControllerTests
+    Implements IDisposable
+
+    Private ReadOnly Saved As New Dictionary(Of String, Tuple(Of Object, RegistryValueKind))
+
+    Private Shared Function ServiceKey() As RegistryKey
+        Return Registry.LocalMachine.CreateSubKey("SOFTWARE\" & Util.AssemblyCompany & "\Cloud Print Service")
+    End Function
+
+    Public Sub New()
+        Using Key = ServiceKey()
+            For Each Name In Key.GetValueNames
+                Saved(Name) = Tuple.Create(Key.GetValue(Name, Nothing, RegistryValueOptions.DoNotExpandEnvironmentNames), Key.GetValueKind(Name))
+            Next
+        End Using
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Using Key = ServiceKey()
+            For Each Name In Key.GetValueNames
+                If Not Saved.ContainsKey(Name) Then Key.DeleteValue(Name)
+            Next
+            For Each Value In Saved
+                Key.SetValue(Value.Key, Value.Value.Item1, Value.Value.Item2)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReadConfigurationReadsThePreparedKey()
+        Using Key = ServiceKey()
+            Key.SetValue("StatusPort", 17300, RegistryValueKind.DWord)
+            Key.SetValue("AutoLandscape", 0, RegistryValueKind.DWord)
+            Key.SetValue("LoginPassword", Util.EncryptString("secret word"))
+            Key.SetValue("Smtpfrom", Util.EncryptString("from@example.com"))
+            Key.SetValue("LicenseKey", "")
+        End Using
+        Main.ReadConfiguration()
+        Assert.Equal(17300, Main.StatusPort)
+        Assert.False(Main.AutoLandscape)
+        Assert.Equal("secret word", Main.LoginPassword)
+        Assert.Equal("from@example.com", Main.SmtpFrom)
+        Assert.Equal(Main.LicenseCode.Free, Main.License)
+        ' The proxy id is made once and kept in the key.
+        Assert.Equal(36, Main.ProxyId.Length)
+        Using Key = ServiceKey()
+            Assert.Equal(Main.ProxyId, Key.GetValue("ProxyId"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EncryptStringIsUndoneByDecryptString()
+        Dim Cipher = Util.EncryptString("p@ss wörd")
+        Assert.NotEqual("p@ss wörd", Cipher)
+        Assert.NotEqual(Cipher, Util.EncryptString("p@ss wörd"))
+        Assert.Equal("p@ss wörd", Util.DecryptString(Cipher))
+    End Sub
+
+    ' Values that are no cipher, such as the "update" marker, come back as they are.
+    <Theory>
+    <InlineData("")>
+    <InlineData("update")>
+    <InlineData("ENCRYPTED_CLIENT_ID_PLACEHOLDER")>
+    Public Sub DecryptStringHandsBackPlainText(Text As String)
+        Assert.Equal(Text, Util.DecryptString(Text))
+    End Sub
+
+    ' A licence key counts only when the licence server confirms it; refused, it is Free.
+    <Fact>
+    Public Sub CheckLicenseGivesFreeUnlessTheServerConfirms()
+        Assert.Equal(Main.LicenseCode.Free, Util.CheckLicense(""))
+        Dim Port = 17390
+        Using Listener As New HttpListener
+            Listener.Prefixes.Add("http://127.0.0.1:" & Port & "/")
+            Listener.Start()
+            Dim Asked As String = Nothing
+            Dim Server = Threading.Tasks.Task.Run(Sub()
+                                                      Dim Context = Listener.GetContext
+                                                      Asked = Context.Request.Url.AbsolutePath
+                                                      Dim Reply = Text.Encoding.UTF8.GetBytes("REFUSED;unknown key")
+                                                      Context.Response.OutputStream.Write(Reply, 0, Reply.Length)
+                                                      Context.Response.Close()
+                                                  End Sub)
+            Main.WebServicesUrl1 = "http://127.0.0.1:" & Port & "/"
+            Main.WebServicesUrl2 = ""
+            Assert.Equal(Main.LicenseCode.Free, Util.CheckLicense(Util.EncryptString("id;00AA00AA00AA;2")))
+            Server.Wait(5000)
+            Assert.Equal("/CheckLicense", Asked)
+        End Using
+    End Sub
+
+    ' Settings' OK saves through MainForm.SaveSettings, which ends by restarting the controller:
+    ' MyAssembly is pointed at this library meanwhile, so the restart it launches exits at once.
+    <Fact>
+    Public Sub SettingsSavedAreReadBack()
+        Main.ReadConfiguration()
+        Main.StatusPort = 17400
+        Main.PageFormattingMode = 3
+        Main.CheckForUpdates = False
+        Main.AutoLandscape = False
+        Main.SmtpSender = "sender@example.com"
+        ' The dialog's proxy boxes give "" when no proxy is set.
+        Main.HttpProxyUser = ""
+        Main.HttpProxyPassword = ""
+        Dim Program = Util.MyAssembly
+        Util.MyAssembly = GetType(ControllerTests).Assembly
+        Try
+            GetType(MainForm).GetMethod("SaveSettings", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(New MainForm, Nothing)
+        Finally
+            Util.MyAssembly = Program
+        End Try
+        Using Key = ServiceKey()
+            Assert.NotEqual("sender@example.com", Key.GetValue("SmtpSender"))
+        End Using
+        Main.StatusPort = 0
+        Main.CheckForUpdates = True
+        Main.AutoLandscape = True
+        Main.SmtpSender = ""
+        Main.ReadConfiguration()
+        Assert.Equal(17400, Main.StatusPort)
+        Assert.Equal(3, Main.PageFormattingMode)
+        Assert.False(Main.CheckForUpdates)
+        Assert.False(Main.AutoLandscape)
+        Assert.Equal("sender@example.com", Main.SmtpSender)
+    End Sub
+
+End Class
