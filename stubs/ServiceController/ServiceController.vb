@@ -63,7 +63,8 @@ Namespace System.ServiceProcess
         End Function
 
         Private Function LockFile() As String
-            Return Path.Combine(Path.GetTempPath, Path.GetFileName(ServiceExe) & ".lock")
+            ' mono-service's own default, so a service started by hand is seen too.
+            Return "/tmp/" & Path.GetFileName(ServiceExe) & ".lock"
         End Function
 
         ''' <summary>The service's process id from the lock file, or 0 when it is not running.</summary>
@@ -129,6 +130,8 @@ Namespace System.ServiceProcess
             ' 1060: the specified service does not exist as an installed service.
             If Not File.Exists(Exe) Then Fail("start", 1060)
             If File.Exists(PausedFile) Then File.Delete(PausedFile)
+            ' A lock file left by a service that died would make mono-service refuse to start.
+            If File.Exists(LockFile) Then File.Delete(LockFile)
             Dim psi As New ProcessStartInfo("mono-service", "-l:""" & LockFile() & """ -d:""" & Path.GetDirectoryName(Exe) & """ """ & Exe & """")
             psi.UseShellExecute = False
             Process.Start(psi).WaitForExit()
