@@ -16,7 +16,8 @@ Imports System.Threading
 ''' trace files the same way and talk to the same web services. Each program keeps the rest of the
 ''' module in its own Partial Module Util. Members here use only what both Main modules declare
 ''' (_s, LicenseCode, SystemRegistryKey, WebServicesUrl1/2, UserAgent, UpdateSeq, ErrorReporting,
-''' DisableErrorReporting, LastErrorReportTime).
+''' DisableErrorReporting, StartUpTime, LastErrorReportTime); the controller also compiles the
+''' service's PrinterInteropt.vb, hence Win32ErrorText and GetWindowsPrinterDevMode here.
 ''' </summary>
 Partial Module Util
 
