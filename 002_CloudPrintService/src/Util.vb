@@ -24,6 +24,7 @@ Partial Module Util
     Public TraceFlag As New TraceSwitch("TraceFlag", "", 0)
     Private _Tracing As Boolean
     Private TraceListener As TextWriterTraceListener
+    Private ReadOnly TraceLock As New Object
     Public MyAssembly As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly()
 
     ''' <summary>
@@ -48,7 +49,7 @@ Partial Module Util
             Dim Method As Reflection.MethodBase = New StackTrace(1 + Depth).GetFrame(0).GetMethod
             Dim Line As String = Format(Now, "yyyy-MM-dd HH:mm:ss.fff") & " <" & Thread.CurrentThread.ManagedThreadId.ToString & "> " & Level.ToString & " " & Method.DeclaringType.Name & "." & Method.Name
             If Not String.IsNullOrEmpty(Message) Then Line &= ": " & Message
-            SyncLock TraceFlag
+            SyncLock TraceLock
                 If TraceListener Is Nothing Then
                     TraceListener = New TextWriterTraceListener(Path.Combine(Path.GetDirectoryName(MyAssembly.Location), Path.GetFileName(MyAssembly.Location).ToLower & ".tra"))
                     Trace.Listeners.Add(TraceListener)
@@ -68,7 +69,7 @@ Partial Module Util
     ''' Closes the trace file so it can be renamed or uploaded; the next MyTrace opens it again.
     ''' </summary>
     Public Sub CloseTrace()
-        SyncLock TraceFlag
+        SyncLock TraceLock
             If TraceListener IsNot Nothing Then
                 Trace.Listeners.Remove(TraceListener)
                 TraceListener.Close()
