@@ -5,8 +5,8 @@ Imports Microsoft.Win32
 
 ' The controller's jobs that run without its window: ReadConfiguration from the shared registry
 ' key, the password cipher, the licence check and the Settings save. The key is shared with the
-' service, so every test restores the values it found.
-<Collection("Registry")>
+' service, so every test restores the values it found and shares the service tests' collection.
+<Collection("Service registry")>
 Public Class ControllerTests
     Implements IDisposable
 
