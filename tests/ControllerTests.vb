@@ -100,8 +100,29 @@ Public Class ControllerTests
 
     ' Settings' OK saves through MainForm.SaveSettings, which ends by restarting the controller:
     ' MyAssembly is pointed at this library meanwhile, so the restart it launches exits at once.
+    ' MainForm needs the Controller's System.ServiceProcess stand-in, so this runs in an AppDomain
+    ' that finds it in ctrl/ (see CloudPrint.Tests.vbproj); the values come back through GetData.
     <Fact>
     Public Sub SettingsSavedAreReadBack()
+        Dim Setup As New AppDomainSetup With {
+            .ApplicationBase = AppDomain.CurrentDomain.BaseDirectory,
+            .PrivateBinPath = "ctrl",
+            .ConfigurationFile = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile}
+        Dim Domain = AppDomain.CreateDomain("Controller", Nothing, Setup)
+        Try
+            Domain.DoCallBack(AddressOf SaveAndReadBack)
+            Assert.NotEqual("sender@example.com", Domain.GetData("StoredSender"))
+            Assert.Equal(17400, Domain.GetData("StatusPort"))
+            Assert.Equal(3, Domain.GetData("PageFormattingMode"))
+            Assert.False(Domain.GetData("CheckForUpdates"))
+            Assert.False(Domain.GetData("AutoLandscape"))
+            Assert.Equal("sender@example.com", Domain.GetData("SmtpSender"))
+        Finally
+            AppDomain.Unload(Domain)
+        End Try
+    End Sub
+
+    Private Shared Sub SaveAndReadBack()
         Main.ReadConfiguration()
         Main.StatusPort = 17400
         Main.PageFormattingMode = 3
@@ -118,19 +139,20 @@ Public Class ControllerTests
         Finally
             Util.MyAssembly = Program
         End Try
+        Dim Domain = AppDomain.CurrentDomain
         Using Key = ServiceKey()
-            Assert.NotEqual("sender@example.com", Key.GetValue("SmtpSender"))
+            Domain.SetData("StoredSender", Key.GetValue("SmtpSender"))
         End Using
         Main.StatusPort = 0
         Main.CheckForUpdates = True
         Main.AutoLandscape = True
         Main.SmtpSender = ""
         Main.ReadConfiguration()
-        Assert.Equal(17400, Main.StatusPort)
-        Assert.Equal(3, Main.PageFormattingMode)
-        Assert.False(Main.CheckForUpdates)
-        Assert.False(Main.AutoLandscape)
-        Assert.Equal("sender@example.com", Main.SmtpSender)
+        Domain.SetData("StatusPort", Main.StatusPort)
+        Domain.SetData("PageFormattingMode", Main.PageFormattingMode)
+        Domain.SetData("CheckForUpdates", Main.CheckForUpdates)
+        Domain.SetData("AutoLandscape", Main.AutoLandscape)
+        Domain.SetData("SmtpSender", Main.SmtpSender)
     End Sub
 
 End Class
