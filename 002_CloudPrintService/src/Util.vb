@@ -16,13 +16,15 @@ Imports System.Threading
 ''' trace files the same way and talk to the same web services. Each program keeps the rest of the
 ''' module in its own Partial Module Util. Members here use only what both Main modules declare
 ''' (_s, LicenseCode, SystemRegistryKey, WebServicesUrl1/2, UserAgent, UpdateSeq, ErrorReporting,
-''' DisableErrorReporting, LastErrorReportTime).
+''' DisableErrorReporting, StartUpTime, LastErrorReportTime); the controller also compiles the
+''' service's PrinterInteropt.vb, hence Win32ErrorText and GetWindowsPrinterDevMode here.
 ''' </summary>
 Partial Module Util
 
     Public TraceFlag As New TraceSwitch("TraceFlag", "", 0)
     Private _Tracing As Boolean
     Private TraceListener As TextWriterTraceListener
+    Private ReadOnly TraceLock As New Object
     Public MyAssembly As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly()
 
     ''' <summary>
@@ -47,9 +49,9 @@ Partial Module Util
             Dim Method As Reflection.MethodBase = New StackTrace(1 + Depth).GetFrame(0).GetMethod
             Dim Line As String = Format(Now, "yyyy-MM-dd HH:mm:ss.fff") & " <" & Thread.CurrentThread.ManagedThreadId.ToString & "> " & Level.ToString & " " & Method.DeclaringType.Name & "." & Method.Name
             If Not String.IsNullOrEmpty(Message) Then Line &= ": " & Message
-            SyncLock TraceFlag
+            SyncLock TraceLock
                 If TraceListener Is Nothing Then
-                    TraceListener = New TextWriterTraceListener(MyAssembly.Location.ToLower & ".tra")
+                    TraceListener = New TextWriterTraceListener(Path.Combine(Path.GetDirectoryName(MyAssembly.Location), Path.GetFileName(MyAssembly.Location).ToLower & ".tra"))
                     Trace.Listeners.Add(TraceListener)
                 End If
                 Trace.WriteLine(Line)
@@ -67,7 +69,7 @@ Partial Module Util
     ''' Closes the trace file so it can be renamed or uploaded; the next MyTrace opens it again.
     ''' </summary>
     Public Sub CloseTrace()
-        SyncLock TraceFlag
+        SyncLock TraceLock
             If TraceListener IsNot Nothing Then
                 Trace.Listeners.Remove(TraceListener)
                 TraceListener.Close()
@@ -125,7 +127,7 @@ Partial Module Util
     Public Function AssemblyInfoVersion() As String
         Dim Version As String = AssemblyAttribute(Of Reflection.AssemblyInformationalVersionAttribute)()?.InformationalVersion
         If String.IsNullOrEmpty(Version) Then Version = MyAssembly.GetName.Version.ToString
-        Return Version.Split("+")(0)
+        Return Version
     End Function
 
     ''' <summary>
