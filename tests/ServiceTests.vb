@@ -25,10 +25,13 @@ Public Class ServiceTests
             Old(Values(i)) = Key.GetValue(Values(i))
             Key.SetValue(Values(i), Values(i + 1))
         Next
+        ' Mono writes its registry files later unless asked; the service reads them at its start.
+        Key.Flush()
         Return Sub()
                    For Each kv In Old
                        If kv.Value Is Nothing Then Key.DeleteValue(kv.Key, False) Else Key.SetValue(kv.Key, kv.Value)
                    Next
+                   Key.Flush()
                    Key.Close()
                End Sub
     End Function
