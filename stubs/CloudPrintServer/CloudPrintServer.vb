@@ -156,7 +156,7 @@ Module CloudPrintServer
             Dim p = ctx.Request.Url.AbsolutePath
             Dim q = ReadRequest(ctx.Request)
             Dim method = p.Substring(p.LastIndexOf("/"c) + 1)
-            If p = "/o/oauth2/auth" Then
+            If p.StartsWith("/o/oauth2/") AndAlso p.EndsWith("/auth") Then
                 Dim code = "4/" & Guid.NewGuid.ToString("N")
                 SyncLock Lock
                     St("codes")(code) = If(q.F("login_hint") = "", DefaultUser, q.F("login_hint"))
@@ -260,9 +260,10 @@ Module CloudPrintServer
     End Function
 
     ' The printer as the API returns it; the stored capabilities text is sent as JSON.
-    Function Out(ByVal p As JObject, ByVal Full As Boolean) As JObject
+    Function Out(ByVal p As JObject, ByVal Full As Boolean, ByVal User As String) As JObject
         Dim o = CType(p.DeepClone, JObject)
         o.Remove("capabilities")
+        If p.Value(Of String)("ownerId") = Owner(User) Then o("tags").Value(Of JArray).Add("^own")
         If Full Then
             Dim caps = p.Value(Of String)("capabilities")
             If Not String.IsNullOrEmpty(caps) Then o("capabilities") = JToken.Parse(caps)
@@ -296,20 +297,20 @@ Module CloudPrintServer
                 If p("displayName") Is Nothing Then p("displayName") = p("name")
                 St("printers").Value(Of JArray).Add(p)
                 r = Ok("Printer registered.")
-                r("printers") = New JArray(Out(p, False))
+                r("printers") = New JArray(Out(p, False, User))
             Case "list", "search"
                 Dim text = q.F("q").ToLower
                 r("printers") = New JArray(Printers.Where(Function(p) Visible(p, User) AndAlso
                                     If(Method = "list", p.Value(Of String)("proxy") = q.F("proxy"),
                                        (p.Value(Of String)("name") & " " & p.Value(Of String)("displayName") & " " & p.Value(Of String)("description") & " " & String.Join(" ", p("tags"))).ToLower.Contains(text))).
-                                    Select(Function(p) Out(p, False)))
+                                    Select(Function(p) Out(p, False, User)))
             Case "printer", "update", "delete", "fetch", "share", "unshare", "submit"
                 Dim p = Find(q.F("printerid"), User)
                 If p Is Nothing Then Return Fail(111, "Printer " & q.F("printerid") & " not found.")
                 Dim id = p.Value(Of String)("id")
                 Select Case Method
                     Case "printer"
-                        r("printers") = New JArray(Out(p, True))
+                        r("printers") = New JArray(Out(p, True, User))
                     Case "update"
                         SetPrinterFields(p, q)
                         r = Ok("Printer updated.")
@@ -369,6 +370,7 @@ Module CloudPrintServer
                             j("status") = q.F("status")
                             If q.F("numberOfPages") <> "" Then j("numberOfPages") = CInt(q.F("numberOfPages"))
                         End If
+                        If j.Value(Of String)("status") = "QUEUED" Then Push(Find(j.Value(Of String)("printerid"), User), j.Value(Of String)("printerid"))
                         j("errorCode") = q.F("code")
                         j("message") = q.F("message")
                         j("updateTime") = Stamp()
