@@ -399,7 +399,7 @@ Partial Module Main
         If Tracing Then MyTrace(TraceLevel.Verbose, "", 0)
         LastJabberPingTime = Now
     End Sub
-    Private Sub Jabber_OnDisconnect(Optional ByVal SuppressErrorMessage As Boolean = False)
+    Private Sub Jabber_OnDisconnect(Optional ByVal SuppressErrorMessage As Boolean = False) Handles Jabber.OnDisconnect
         If Tracing Then MyTrace(TraceLevel.Verbose, "", 0)
 
         If Jabber.Closing = False AndAlso JabberReconnect <> 0 Then
