@@ -390,8 +390,6 @@ Partial Module Main
 
 
         Jabber = New JabberChannel(JabberHost, JabberPort, xmppname, authtoken, GCP.OAuth2Authentication, LoginSource, domainname, GCP.ProxyId, GCP.HttpProxy, GCP.HttpProxyUser, GCP.HttpProxyPassword)
-        ' A dropped connection restarts XMPP at once rather than at BusyMonitor's 5-minute check.
-        AddHandler Jabber.OnDisconnect, Sub() Jabber_OnDisconnect()
         Jabber.Connect()
     End Sub
 
