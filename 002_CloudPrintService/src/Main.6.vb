@@ -201,11 +201,9 @@ Partial Module Main
                 TestStream.Close()
             Catch ex As System.IO.FileNotFoundException
                 If Tracing Then MyTrace(TraceLevel.Info, "  file gone:" & MessageFrom, 0)
-                ' A vanished file is removed and the loop ends. ProcessingJobQueue then goes
-                ' False, so any remaining entries wait for the next watcher event to start a new
-                ' worker.
+                ' A vanished file is removed and the loop goes on with the other queued files.
                 MessageFrom = CStr(PrintJobQueue.Dequeue)
-                Exit While
+                Continue While
             Catch ex As Exception
                 If Tracing Then MyTrace(TraceLevel.Info, "  file busy:" & MessageFrom, 0)
                 Continue While
