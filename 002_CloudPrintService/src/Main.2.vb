@@ -107,6 +107,10 @@ Partial Module Main
         'SSL Options
         GCP.UseSSL = SystemRegistryKey.GetValue("UseSSL", True)
         If Tracing Then Util.MyTrace(TraceLevel.Info, "         usessl=" & GCP.UseSSL.ToString, 0)
+        GCP.CloudPrintUrl = SystemRegistryKey.GetValue("CloudPrintURL", If(GCP.UseSSL, "https", "http") & "://www.google.com/cloudprint/")
+        If Tracing Then Util.MyTrace(TraceLevel.Info, "  cloudprinturl=" & GCP.CloudPrintUrl, 0)
+        GCP.OAuth2Url = SystemRegistryKey.GetValue("OAuth2URL", "https://accounts.google.com/o/oauth2/")
+        If Tracing Then Util.MyTrace(TraceLevel.Info, "      oauth2url=" & GCP.OAuth2Url, 0)
         GCP.OAuth2Authentication = SystemRegistryKey.GetValue("UseOAuth2", 0)
         If Tracing Then Util.MyTrace(TraceLevel.Info, "      useoauth2=" & GCP.OAuth2Authentication.ToString, 0)
 

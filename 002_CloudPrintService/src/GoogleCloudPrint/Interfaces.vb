@@ -74,30 +74,10 @@ Namespace GoogleCloudPrint
         Public LastXSRFTime As Date = Now
 
         ''' <summary>
-        ''' The cloud print API, from the service's registry value CloudPrintURL, else the public
-        ''' address (https when UseSSL).
+        ''' The cloud print API and the OAuth2 endpoints (registry values CloudPrintURL and OAuth2URL).
         ''' </summary>
-        Public ReadOnly Property CloudPrintUrl As String
-            Get
-                Return Setting("CloudPrintURL", If(UseSSL, "https", "http") & "://www.google.com/cloudprint/")
-            End Get
-        End Property
-
-        ''' <summary>
-        ''' The OAuth2 endpoints, from the registry value OAuth2URL, else the public address.
-        ''' </summary>
-        Public ReadOnly Property OAuth2Url As String
-            Get
-                Return Setting("OAuth2URL", "https://accounts.google.com/o/oauth2/")
-            End Get
-        End Property
-
-        Private Shared Function Setting(ByVal Name As String, ByVal DefaultValue As String) As String
-            Dim Value As String = DefaultValue
-            If Main.SystemRegistryKey IsNot Nothing Then Value = CStr(Main.SystemRegistryKey.GetValue(Name, DefaultValue))
-            If Not Value.EndsWith("/") Then Value &= "/"
-            Return Value
-        End Function
+        Public CloudPrintUrl As String = "https://www.google.com/cloudprint/"
+        Public OAuth2Url As String = "https://accounts.google.com/o/oauth2/"
 
         ' ---- OAuth2 ----
 
@@ -114,7 +94,7 @@ Namespace GoogleCloudPrint
         Private Function TokenRequest(ByVal Body As String, ByVal RefreshToken As String) As OAuth2Tokens
             If Tracing() Then MyTrace(TraceLevel.Info, Body.Split("&"c)(0), 0)
             Body &= "&client_id=" & Uri.EscapeDataString(NS(OAuth2ClientID)) & "&client_secret=" & Uri.EscapeDataString(NS(OAuth2ClientSecret))
-            Dim Reply As String = Send(OAuth2Url & "token", "application/x-www-form-urlencoded", Encoding.UTF8.GetBytes(Body), False)
+            Dim Reply As String = Send(OAuth2Url.TrimEnd("/"c) & "/token", "application/x-www-form-urlencoded", Encoding.UTF8.GetBytes(Body), False)
             Dim Tokens As OAuth2Tokens = JsonConvert.DeserializeObject(Of OAuth2Tokens)(Reply)
             If String.IsNullOrEmpty(Tokens.access_token) Then Throw New GCPException("OAuth2 token request failed: " & Reply)
             ' A refresh answer need not repeat the refresh token.
@@ -177,7 +157,7 @@ Namespace GoogleCloudPrint
             Return New String(,) {{"printer", Printer.Name}, {"display_name", Printer.DisplayName}, {"default_display_name", Printer.DisplayName},
                                   {"proxy", ProxyId}, {"description", Printer.Description}, {"location", Printer.Location},
                                   {"capabilities", Printer.PrinterCapabilitiesCDD.toJson}, {"use_cdd", "true"}, {"status", Printer.Status},
-                                  {"tag", "type=" & Printer.Type}, {"tag", "driver=" & Printer.DriverName}}
+                                  {"tag", "type=" & Printer.Type}, {"tag", "driver=" & Printer.DriverName}, {"tag", "proxyname=" & ProxyName}}
         End Function
 
         ''' <summary>
@@ -371,7 +351,7 @@ Namespace GoogleCloudPrint
                 Write(vbCrLf)
             End If
             Write("--" & Boundary & "--" & vbCrLf)
-            Dim Reply As String = Send(CloudPrintUrl & Method, "multipart/form-data; boundary=" & Boundary, Body.ToArray, True)
+            Dim Reply As String = Send(CloudPrintUrl.TrimEnd("/"c) & "/" & Method, "multipart/form-data; boundary=" & Boundary, Body.ToArray, True)
             If DumpJson Then MyTrace(TraceLevel.Info, Method & ":" & Reply, 0)
             Dim Result As JObject = JObject.Parse(Reply)
             If Result.Value(Of Boolean?)("success") = False Then
