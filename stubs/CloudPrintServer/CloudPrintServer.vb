@@ -164,7 +164,8 @@ Module CloudPrintServer
                 End SyncLock
                 Reply(ctx, 200, "<html><head><title>Success code=" & code & "</title></head><body>Copy this code to the application: <input id=""code"" value=""" & code & """ readonly></body></html>", "text/html; charset=utf-8")
             ElseIf p = "/o/oauth2/token" Then
-                Reply(ctx, 200, Token(q).ToString)
+                Dim t = Token(q)
+                Reply(ctx, If(t("error") Is Nothing, 200, 400), t.ToString)
             ElseIf p.StartsWith("/cloudprint/") Then
                 Dim auth As String = If(ctx.Request.Headers("Authorization"), "")
                 Dim user As String = Nothing

@@ -160,7 +160,6 @@ Namespace GoogleCloudPrint
         ''' </summary>
         Public Sub SubmitJob(ByVal Job As Job)
             Main.GCP.SubmitJob(Me, Job)
-            Job.Printer = Me
             If Main.ArchiveSubmitted AndAlso Main.License = Main.LicenseCode.Pro AndAlso Not String.IsNullOrEmpty(Job.FilePath) Then
                 Try
                     Dim Folder As String = Main.FileDirectory & "Archives\Submitted\"
