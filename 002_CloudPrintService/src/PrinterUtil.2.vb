@@ -28,7 +28,9 @@ Partial Public Class PrinterUtil
 
             Dim Page As PageSettings = Job.PrinterSettings.DefaultPageSettings
             Dim Width, Height As Integer
-            If ApplyHardMargins Then
+            ' A driver that gives no printable area for the paper (Mono's for a custom size)
+            ' prints on the whole sheet.
+            If ApplyHardMargins AndAlso Not Page.PrintableArea.IsEmpty Then
                 Width = Page.PrintableArea.Width
                 Height = Page.PrintableArea.Height
                 ' PrintableArea is given for portrait paper.

@@ -18,7 +18,7 @@ Public Class Sorax
 
     Public Sub OpenPDF(ByVal FileName As String, ByVal UserPassword As String, ByVal OwnerPassword As String)
         ClosePDF()
-        mFileName = FileName
+        mFileName = NativePath(FileName)
         mPassword = If(String.IsNullOrEmpty(UserPassword), OwnerPassword, UserPassword)
         OpenReader(72)
         PageCount = mReader.GetPageCount()
@@ -70,11 +70,19 @@ Public Class Sorax
     ''' True when the first page is wider than it is high.
     ''' </summary>
     Public Function IsPDFLandscape(ByVal FileName As String) As Boolean
-        Using Reader = DocLib.Instance.GetDocReader(FileName, New PageDimensions(1.0))
+        Using Reader = DocLib.Instance.GetDocReader(NativePath(FileName), New PageDimensions(1.0))
             Using PageReader = Reader.GetPageReader(0)
                 Return PageReader.GetPageWidth() > PageReader.GetPageHeight()
             End Using
         End Using
+    End Function
+
+    ''' <summary>
+    ''' PDFium opens the file itself, past Mono's mapping of "\" in paths, so the separators are
+    ''' made the system's own (no change on Windows).
+    ''' </summary>
+    Private Shared Function NativePath(ByVal FileName As String) As String
+        Return FileName.Replace("\"c, IO.Path.DirectorySeparatorChar)
     End Function
 
     Public Sub ClosePDF()

@@ -37,6 +37,8 @@ Partial Module Util
     ''' </summary>
     Public Sub SendStatus(ByVal Message As String, Optional ByVal Depth As Integer = 0)
         If Tracing() Then MyTrace(TraceLevel.Verbose, Message, Depth + 1)
+        ' Nothing can be sent before ReadConfiguration has set the controller's port.
+        If IPSendPoint.Port = 0 Then Return
         Try
             Dim bytes As Byte() = Encoding.UTF8.GetBytes(Message)
             SyncLock SendLock

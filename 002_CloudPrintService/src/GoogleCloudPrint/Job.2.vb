@@ -63,10 +63,10 @@ Namespace GoogleCloudPrint
                         JobTicket.PageOrientation = System.Printing.PageOrientation.Portrait
                     End If
 
-                    ' Copies are capped at the driver's maximum. The capped value is written back
-                    ' into the cloud ticket, so every later GetCopies call returns the capped
-                    ' number.
-                    If CloudTicket.print.GetCopies > PrinterSettings.MaximumCopies Then CloudTicket.print.SetCopies(PrinterSettings.MaximumCopies)
+                    ' Copies are capped at the driver's maximum, when the driver gives one (Mono
+                    ' reports 0 for CUPS queues). The capped value is written back into the cloud
+                    ' ticket, so every later GetCopies call returns the capped number.
+                    If CloudTicket.print.GetCopies > PrinterSettings.MaximumCopies AndAlso PrinterSettings.MaximumCopies > 0 Then CloudTicket.print.SetCopies(PrinterSettings.MaximumCopies)
                     If Tracing Then MyTrace(TraceLevel.Info, "         cticket.copies=" & CloudTicket.print.GetCopies.ToString, 0)
                     PrinterSettings.Copies = CloudTicket.print.GetCopies
                     JobTicket.CopyCount = CloudTicket.print.GetCopies

@@ -109,7 +109,8 @@ Namespace GoogleCloudPrint
                 If Not settings.IsValid Then Throw New PrintingException("Printer " & WindowsName & " not found.")
                 cdd.printer.AddOrientation(OrientationOption.OrientationType.PORTRAIT, Not settings.DefaultPageSettings.Landscape)
                 cdd.printer.AddOrientation(OrientationOption.OrientationType.LANDSCAPE, settings.DefaultPageSettings.Landscape)
-                cdd.printer.copies = New Copies(1, Math.Max(1, CInt(settings.MaximumCopies)))
+                ' Mono reports no maximum (0) for CUPS queues; Copies then keeps its own.
+                cdd.printer.copies = If(settings.MaximumCopies > 0, New Copies(1, settings.MaximumCopies), New Copies())
                 cdd.printer.collate = New Collate(True)
                 cdd.printer.AddDuplex(DuplexOption.DuplexType.NO_DUPLEX, True)
                 If settings.CanDuplex Then
@@ -288,7 +289,7 @@ Namespace GoogleCloudPrint
         Private Sub JobFailed(ByVal Job As Job, ByVal ex As Exception)
             ErrorCount += 1
             TotalErrorCount += 1
-            Dim msg As String = String.Format("Job '{0}' failed on {1}." & vbCrLf & "{2}", Job.Title, Name, ExDesc(ex, False, False, False))
+            Dim msg As String = String.Format("Job '{0}' failed on {1}." & vbCrLf & "{2}", Job.Title, Name, ExDesc(ex, False, True, True).Trim)
             MyTrace(TraceLevel.Error, ex.ToString, 0)
             WriteEventLog(msg, EventLogEntryType.Error)
             SendStatus("joberror" & CmdSep & msg, 0)
