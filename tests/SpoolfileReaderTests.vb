@@ -20,7 +20,7 @@ Public Class SpoolfileReaderTests
 
     ' An A4 EMF at 300 dpi holding one rectangle. Mono's libgdiplus records no EMF, so the records
     ' are written here and read back through System.Drawing's Metafile by the reader.
-    Private Shared Function EmfPage(Width As Integer) As Byte()
+    Friend Shared Function EmfPage(Width As Integer) As Byte()
         Dim ms As New MemoryStream, w As New BinaryWriter(ms)
         For Each v In {1, 108, 0, 0, 2479, 3507, 0, 0, 21000, 29700, &H464D4520, &H10000, 108 + 24 + 20, 3, 1, 0, 0, 0, 2480, 3508, 210, 297, 0, 0, 0, 210000, 297000}
             w.Write(v) 'EMR_HEADER; nHandles and sReserved share one Int32
@@ -30,7 +30,7 @@ Public Class SpoolfileReaderTests
         Return ms.ToArray
     End Function
 
-    Private Shared Function WriteSpoolFile(JobInfo As String, ParamArray Pages()() As Byte) As String
+    Friend Shared Function WriteSpoolFile(JobInfo As String, ParamArray Pages()() As Byte) As String
         Dim FileName = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".SPL")
         Using w As New BinaryWriter(File.Create(FileName))
             Dim dm = DevModeBytes(2, 3)

@@ -138,7 +138,9 @@ Partial Module Main
 
                 ' Only Changed is handled. Each watcher is kept in DirectoryMonitors so it stays
                 ' referenced while monitoring runs.
-                Dim fsw = New FileSystemWatcher(DirectoryPath)
+                ' Mono's watcher does not map "\" in the path (MONO_IOMAP), so it is given the
+                ' system's separator; on Windows this changes nothing.
+                Dim fsw = New FileSystemWatcher(DirectoryPath.Replace("\", Path.DirectorySeparatorChar))
                 AddHandler fsw.Changed, New FileSystemEventHandler(AddressOf Main.DirectoryFileChanged)
                 fsw.EnableRaisingEvents = True
                 DirectoryMonitors.Add(fsw, Nothing)
@@ -469,7 +471,7 @@ Partial Module Main
         LastNetworkChange = Now
     End Sub
 
-    Private Sub DeleteArchivedJobsThread()
+    Friend Sub DeleteArchivedJobsThread()
         If Tracing Then MyTrace(TraceLevel.Info, ArchiveDays.ToString, 0)
 
         For Each SubDir In My.Computer.FileSystem.GetDirectories(FileDirectory & "\Archives")

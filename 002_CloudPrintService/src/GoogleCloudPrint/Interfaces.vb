@@ -300,7 +300,7 @@ Namespace GoogleCloudPrint
                 Fields.AddRange({"tag", Tag})
             Next
             Dim FileName As String = If(String.IsNullOrEmpty(Job.HtmlFilePath), Job.FilePath, Job.HtmlFilePath)
-            If String.IsNullOrEmpty(FileName) Then
+            If String.IsNullOrEmpty(FileName) OrElse Job.ContentType = "url" Then
                 Fields.AddRange({"contentType", "url", "content", Job.FileUrl})
                 FileName = ""
             Else
