@@ -2,6 +2,7 @@ Imports System.Drawing
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Threading
+Imports System.Xml.Linq
 Imports Microsoft.Win32
 Imports CloudPrintService
 Imports CloudPrintService.GoogleCloudPrint
@@ -11,61 +12,129 @@ Imports CloudPrintService.GoogleCloudPrint
 <Collection("Service registry")>
 Public Class ServiceTests
 
-    Private Const KeyName As String = "SOFTWARE\Cloud Print\Cloud Print Service"
-
     Private Shared ReadOnly ServiceDir As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "002_CloudPrintService", "src", "bin", "Debug", "net48"))
 
     ''' <summary>
-    ''' Sets registry values for one test and gives back a step that restores the old ones.
+    ''' A Mono registry of the service's own (MONO_REGISTRY_PATH), holding its key with Values and,
+    ''' when given, an enabled printer; so no other program's settings reach the run.
     ''' </summary>
-    Private Shared Function SetValues(ParamArray Values() As Object) As Action
-        Dim Key As RegistryKey = Registry.LocalMachine.CreateSubKey(KeyName)
-        Dim Old As New Dictionary(Of String, Object)
-        For i As Integer = 0 To Values.Length - 1 Step 2
-            Old(Values(i)) = Key.GetValue(Values(i))
-            Key.SetValue(Values(i), Values(i + 1))
-        Next
-        ' Mono writes its registry files later unless asked; the service reads them at its start.
-        Key.Flush()
-        Return Sub()
-                   For Each kv In Old
-                       If kv.Value Is Nothing Then Key.DeleteValue(kv.Key, False) Else Key.SetValue(kv.Key, kv.Value)
-                   Next
-                   Key.Flush()
-                   Key.Close()
-               End Sub
+    Private Shared Function ServiceRegistry(ByVal Values As Dictionary(Of String, Object), Optional ByVal Printer As String = Nothing) As String
+        Dim Root As String = Path.Combine(Path.GetTempPath, "cpsreg-" & Guid.NewGuid.ToString("N"))
+        Dim KeyDir As String = Path.Combine(Root, "LocalMachine", "software", "cloud print", "cloud print service")
+        WriteValues(KeyDir, Values)
+        If Printer IsNot Nothing Then WriteValues(Path.Combine(KeyDir, "printers", Printer.ToLower), New Dictionary(Of String, Object) From {{"Enabled", 1}})
+        Return Root
     End Function
 
-    ' A service run by mono-service reads its settings, and a login it cannot make (OAuth2 not
-    ' chosen) is reported to the controller as a startup failure before the process ends.
+    Private Shared Sub WriteValues(ByVal KeyDir As String, ByVal Values As Dictionary(Of String, Object))
+        Directory.CreateDirectory(KeyDir)
+        Dim Xml As New XElement("values", Values.Select(Function(kv) New XElement("value", New XAttribute("name", kv.Key), New XAttribute("type", If(TypeOf kv.Value Is Integer, "int", "string")), kv.Value)))
+        Xml.Save(Path.Combine(KeyDir, "values.xml"))
+    End Sub
+
+    ''' <summary>
+    ''' Starts the service as mono-service does and returns the process id from its lock file.
+    ''' </summary>
+    Private Shared Function StartService(ByVal RegistryRoot As String, ByVal LockFile As String) As Integer
+        Dim Info As New ProcessStartInfo("mono-service", "-l:" & LockFile & " -d:" & ServiceDir & " CloudPrintService.exe") With {.UseShellExecute = False}
+        Info.EnvironmentVariables("MONO_IOMAP") = "all"
+        Info.EnvironmentVariables("MONO_REGISTRY_PATH") = RegistryRoot
+        Process.Start(Info).WaitForExit()
+        ' The daemon writes its id a moment after mono-service has returned.
+        For i As Integer = 1 To 100
+            If File.Exists(LockFile) AndAlso File.ReadAllText(LockFile).Trim.Length > 0 Then Exit For
+            Thread.Sleep(100)
+        Next
+        Return CInt(File.ReadAllText(LockFile).Trim)
+    End Function
+
+    Private Shared Function Running(ByVal Pid As Integer) As Boolean
+        Return Process.GetProcesses.Any(Function(p) p.Id = Pid)
+    End Function
+
+    Private Shared Function WaitForExit(ByVal Pid As Integer, ByVal Seconds As Integer) As Boolean
+        Dim Deadline As Date = Now.AddSeconds(Seconds)
+        While Now < Deadline AndAlso Running(Pid)
+            Thread.Sleep(250)
+        End While
+        Return Not Running(Pid)
+    End Function
+
+    ''' <summary>
+    ''' The next status message whose command word is Command, as the controller receives it.
+    ''' </summary>
+    Private Shared Function Receive(ByVal Listener As UdpClient, ByVal Command As String) As String()
+        While True
+            Dim From As IPEndPoint = Nothing
+            Dim Parts() As String = System.Text.Encoding.UTF8.GetString(Listener.Receive(From)).Split(ChrW(7))
+            If Parts(0) = Command Then Return Parts
+        End While
+        Return Nothing
+    End Function
+
+    Private Shared Function FreeUdpPort() As Integer
+        Using u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+            Return CType(u.Client.LocalEndPoint, IPEndPoint).Port
+        End Using
+    End Function
+
+    ' The README's run against the stand-in cloud: the service reads its settings, signs in with an
+    ' authorization code stored as the controller stores it, creates the robot account, registers
+    ' the enabled CUPS queue, connects XMPP, reaches ProcessJobs, pauses, continues and stops.
+    <Fact>
+    Public Sub ServiceRunsAgainstTheCloudAndStops()
+        Using Cloud As New CloudPrintServerFixture
+            Dim Port As Integer = FreeUdpPort()
+            Dim Root As String = ServiceRegistry(New Dictionary(Of String, Object) From {
+                {"UseOAuth2", 1}, {"OAuth2AuthCode", Util.EncryptString("4/code")}, {"OAuth2RefreshToken", "update"},
+                {"CloudPrintURL", Cloud.Url & "/cloudprint/"}, {"OAuth2URL", Cloud.Url & "/o/oauth2/"},
+                {"WebServicesURL1", Cloud.Url & "/ws1/"}, {"WebServicesURL2", Cloud.Url & "/ws2/"},
+                {"JabberHost", "127.0.0.1"}, {"JabberPort", Cloud.XmppPort}, {"StatusPort", Port},
+                {"MonitorDirectories", 0}, {"FileDirectory", Path.Combine(Cloud.Data, "service") & "/"}}, "CloudPDF")
+            Dim LockFile As String = Path.Combine(Root, "service.lock")
+            Try
+                Using Listener As New UdpClient(New IPEndPoint(IPAddress.Loopback, Port))
+                    Listener.Client.ReceiveTimeout = 30000
+                    Dim Pid As Integer = StartService(Root, LockFile)
+                    Assert.EndsWith("@cloudprint.robot.localhost", Receive(Listener, "robotuser")(1))
+                    Assert.Equal({"printer", "CloudPDF", "Idle"}, Receive(Listener, "printer").Take(3))
+                    Dim State As String = File.ReadAllText(Path.Combine(Cloud.Data, "state.json"))
+                    Assert.Contains("""CloudPDF""", State)
+                    ' Paused, the service polls no more; continued, it processes the printers again.
+                    Process.Start("kill", "-USR1 " & Pid).WaitForExit()
+                    Thread.Sleep(1000)
+                    Process.Start("kill", "-USR2 " & Pid).WaitForExit()
+                    Assert.Equal("CloudPDF", Receive(Listener, "printer")(1))
+                    Process.Start("kill", "-TERM " & Pid).WaitForExit()
+                    Assert.True(WaitForExit(Pid, 30), "service still running")
+                End Using
+                Dim Stored As String = File.ReadAllText(Path.Combine(Root, "LocalMachine", "software", "cloud print", "cloud print service", "values.xml"))
+                Assert.Contains("LastShutdownTime", Stored)
+                Assert.Contains("RobotXmppJid", Stored)
+            Finally
+                Directory.Delete(Root, True)
+            End Try
+        End Using
+    End Sub
+
+    ' A login it cannot make (OAuth2 not chosen) is reported to the controller as a startup failure,
+    ' and the process ends.
     <Fact>
     Public Sub StartWithoutOAuth2ReportsStartupFailure()
-        Dim Restore = SetValues("UseOAuth2", 0, "StatusPort", 17371, "JabberEnabled", 0, "MonitorDirectories", 0)
-        Dim LockFile As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".lock")
+        Dim Port As Integer = FreeUdpPort()
+        Dim Root As String = ServiceRegistry(New Dictionary(Of String, Object) From {{"UseOAuth2", 0}, {"StatusPort", Port}, {"JabberEnabled", 0}, {"MonitorDirectories", 0}})
         Try
-            Using Listener As New UdpClient(New IPEndPoint(IPAddress.Loopback, 17371))
+            Using Listener As New UdpClient(New IPEndPoint(IPAddress.Loopback, Port))
                 Listener.Client.ReceiveTimeout = 30000
-                Dim Info As New ProcessStartInfo("mono-service", "-l:" & LockFile & " -d:" & ServiceDir & " CloudPrintService.exe") With {.UseShellExecute = False}
-                Info.EnvironmentVariables("MONO_IOMAP") = "all"
-                Process.Start(Info).WaitForExit()
-                Dim Message As String = ""
-                While Not Message.StartsWith("joberror")
-                    Dim From As IPEndPoint = Nothing
-                    Message = System.Text.Encoding.UTF8.GetString(Listener.Receive(From))
-                End While
+                Dim Pid As Integer = StartService(Root, Path.Combine(Root, "service.lock"))
+                Dim Message As String = Receive(Listener, "joberror")(1)
                 Assert.Contains("Service startup failed", Message)
                 Assert.Contains("OAuth2", Message)
+                ' StateMachine waits 5 s after the report and then ends the process.
+                Assert.True(WaitForExit(Pid, 20), "service still running")
             End Using
-            ' StateMachine waits 5 s after the report and then ends the process.
-            Dim Pid As Integer = CInt(File.ReadAllText(LockFile).Trim)
-            Dim Deadline As Date = Now.AddSeconds(20)
-            While Now < Deadline AndAlso Process.GetProcesses.Any(Function(p) p.Id = Pid)
-                Thread.Sleep(500)
-            End While
-            Assert.False(Process.GetProcesses.Any(Function(p) p.Id = Pid), "service still running")
         Finally
-            Restore()
-            File.Delete(LockFile)
+            Directory.Delete(Root, True)
         End Try
     End Sub
 

@@ -262,6 +262,8 @@ Partial Module Main
             ' The escaped "/" and ":" with the en-US culture give literal separators, so the
             ' stored text does not depend on the machine's date settings.
             SystemRegistryKey.SetValue("LastShutdownTime", LastShutDown.ToString("M\/d\/yyyy H\:mm\:ss", English), RegistryValueKind.String)
+            ' Mono writes registry changes out a little later; End below would lose them.
+            SystemRegistryKey.Flush()
             If LogToWindowsEL Then WriteEventLog("Service shutdown successfully.")
         Catch clEx As ClientLoginException
             ' Wrong credentials are traced only when Tracing is on, while other login errors are
