@@ -284,7 +284,7 @@ Partial Module Main
         If Tracing Then Util.MyTrace(TraceLevel.Info, "        smtpssl=" & SmtpSSL.ToString, 0)
         SmtpSender = Util.DecryptString(SystemRegistryKey.GetValue("SmtpSender", ""))
         If Tracing Then Util.MyTrace(TraceLevel.Info, "     smtpsender=" & SmtpSender, 0)
-        SmtpFrom = Util.DecryptString(SystemRegistryKey.GetValue("Smtpfrom", ""))
+        SmtpFrom = Util.DecryptString(SystemRegistryKey.GetValue("SmtpFrom", ""))
         If Tracing Then Util.MyTrace(TraceLevel.Info, "       smtpfrom=" & SmtpFrom, 0)
         SmtpSubject = SystemRegistryKey.GetValue("SmtpSubject", "Cloud Print for Windows Print Job")
         If Tracing Then Util.MyTrace(TraceLevel.Info, "    smtpsubject=" & SmtpSubject, 0)
