@@ -137,8 +137,9 @@ Partial Module Main
                 My.Computer.FileSystem.WriteAllText(DirectoryPath & "\PrinterId.txt", GCPPrinter.Id, False)
 
                 ' Only Changed is handled. Each watcher is kept in DirectoryMonitors so it stays
-                ' referenced while monitoring runs.
-                Dim fsw = New FileSystemWatcher(DirectoryPath)
+                ' referenced while monitoring runs. The watcher gets the system's separators,
+                ' since Mono's does not map "\" in paths (no change on Windows).
+                Dim fsw = New FileSystemWatcher(DirectoryPath.Replace("\"c, Path.DirectorySeparatorChar))
                 AddHandler fsw.Changed, New FileSystemEventHandler(AddressOf Main.DirectoryFileChanged)
                 fsw.EnableRaisingEvents = True
                 DirectoryMonitors.Add(fsw, Nothing)
