@@ -254,4 +254,30 @@ Public Class SubmitJobTests
         End Try
     End Sub
 
+    ' The housekeeping loop tells the Controller that the service is busy and renews the sign-in
+    ' token once it is older than 11 hours.
+    <Fact>
+    Public Sub BusyMonitorSendsBusyFlagAndRenewsToken()
+        Dim Restore = Start()
+        Try
+            Dim Token As String = Main.GCP.OAuth2UserTokens.access_token
+            Main.GCP.LastXSRFTime = Now.AddHours(-12)
+            Dim From As IPEndPoint = Nothing
+            While Controller.Available > 0 : Controller.Receive(From) : End While
+            For i As Integer = 1 To 2
+                ThreadPool.QueueUserWorkItem(Sub() Thread.Sleep(3000))
+            Next
+            Dim Monitor As New Thread(AddressOf Main.BusyMonitor)
+            Monitor.Start()
+            Assert.Equal("busy" & ChrW(7) & "True", Text.Encoding.UTF8.GetString(Controller.Receive(From)))
+            Main.StopPrinting = True
+            Monitor.Join()
+            Assert.NotEqual(Token, Main.GCP.OAuth2UserTokens.access_token)
+            Assert.True(Main.GCP.LastXSRFTime > Now.AddMinutes(-1))
+        Finally
+            Main.StopPrinting = False
+            Restore()
+        End Try
+    End Sub
+
 End Class
