@@ -212,12 +212,28 @@ Public Class SubmitJobTests
             Dim Jobs = Ask("joblistend", "printerjoblist", "id=" & Printer.Id)
             Assert.StartsWith("joblistprinter" & ChrW(7) & "CloudPDF", Jobs(0))
             Assert.Contains(Jobs, Function(m) m.StartsWith("joblistitem") AndAlso m.Contains(Sent.Id & ChrW(7) & "Listed" & ChrW(7) & "QUEUED"))
-            Assert.Equal(2, Ask("joblistend", "printerjoblist", "CloudPDF+arcsub").Count)
 
             Assert.Contains("bob@example.com", Ask("jobdone", "addshare", Printer.Id, "bob@example.com", "True").Last)
             Assert.Contains(Ask("sharelistend", "printersharelist", "CloudPDF"), Function(m) m.StartsWith("sharelistitem" & ChrW(7) & "bob@example.com"))
             Ask("jobdone", "deleteshare", Printer.Id, "bob@example.com")
             Assert.DoesNotContain(Ask("sharelistend", "printersharelist", "CloudPDF"), Function(m) m.Contains("bob@example.com"))
+
+            Main.GCP.SendControl(Sent.Id, Job.JobStatusType.ERROR, 0, "", 2)
+            Ask("", "job", "CloudPDF", Sent.Id, "reprint")
+            Thread.Sleep(1000)
+            Assert.Equal(Job.JobStatusType.QUEUED, CloudJob("Listed").JobStatus)
+
+            Dim Submitted As String = Main.FileDirectory & "Archives/Submitted/"
+            Directory.CreateDirectory(Submitted)
+            Sent.FilePath = Submitted & Sent.Id.Replace("-", "") & ".pdf"
+            File.Copy("/usr/share/cups/data/classified.pdf", Sent.FilePath)
+            Sent.SerialzeJob(Submitted & Sent.Id.Replace("-", "") & ".json")
+            Assert.Contains(Ask("joblistend", "printerjoblist", "CloudPDF+arcsub"), Function(m) m.Contains(Sent.Id & ChrW(7) & "Listed"))
+            Ask("", "job", "CloudPDF", Sent.Id, "resubmitarcsub")
+            Ask("", "job", "CloudPDF", Sent.Id, "deletearcsub")
+            Thread.Sleep(2000)
+            Assert.Equal(2, Main.GCP.GetPrintJobs(Printer.Id, "").Where(Function(j) j.Title = "Listed").Count)
+            Assert.Empty(Directory.GetFiles(Submitted, Sent.Id.Replace("-", "") & ".*"))
 
             Dim Archived As String = Main.FileDirectory & "Archives/Downloaded/"
             Directory.CreateDirectory(Archived)
@@ -225,7 +241,7 @@ Public Class SubmitJobTests
             Ask("", "job", "CloudPDF", Sent.Id, "deletearcdl")
             Ask("", "job", "CloudPDF", Sent.Id, "delete")
             Thread.Sleep(2000)
-            Assert.Empty(Directory.GetFiles(Archived))
+            Assert.Empty(Directory.GetFiles(Archived, Sent.Id.Replace("-", "") & ".*"))
             Assert.DoesNotContain(Main.GCP.GetPrintJobs(Printer.Id, ""), Function(j) j.Id = Sent.Id)
         Finally
             Restore()
