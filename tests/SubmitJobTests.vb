@@ -94,10 +94,11 @@ Public Class SubmitJobTests
         Return False
     End Function
 
-    ' A file with its ticket and tags, a URL and a Drive link reach the cloud as the Controller's
-    ' submit sends them; a deleted source goes; the free edition stops after three jobs a day.
+    ' A file with its ticket and tags, a URL, a text file (as HTML) and a Drive link reach the
+    ' cloud as the Controller's submit sends them; a deleted source goes; the free edition stops
+    ' after three jobs a day until the next day.
     <Fact>
-    Public Sub SubmitCommandSendsFileUrlAndDriveLink()
+    Public Sub SubmitCommandSendsFileUrlTextAndDriveLink()
         Dim Restore = Start()
         Try
             Dim Source As String = Path.Combine(Cloud.Data, "letter.pdf")
@@ -115,16 +116,25 @@ Public Class SubmitJobTests
 
             Ask("", "submit", Printer.Id, "Page", "http://127.0.0.1/page.html", "url", "", "1", "", "100", "", "False")
             Assert.Equal("http://127.0.0.1/page.html", Stored("files", CloudJob("Page")))
+            Dim Note As String = Path.Combine(Cloud.Data, "note.txt")
+            File.WriteAllText(Note, "first" & vbCrLf & "second")
+            Ask("", "submit", Printer.Id, "Note", Note, "txt", "", "1", "", "100", "", "False")
+            Dim Html As Job = CloudJob("Note")
+            Assert.Equal("text/html", Html.ContentType)
+            Assert.Contains("first<br>", Stored("files", Html))
+            Thread.Sleep(500)
+            Dim Reply = Ask("joberror", "submit", Printer.Id, "Fourth", Note, "txt", "", "1", "", "100", "", "True")
+            Assert.Contains("Daily Submission Limit Reached", Reply.Last)
+            Assert.False(File.Exists(Note))
+
+            Main.LastSubmissionTime = Now.AddDays(-1)
             Dim Link As String = Path.Combine(Cloud.Data, "plan.gsheet")
             File.WriteAllText(Link, "{""url"": ""https://docs.example/spreadsheets/d/1"", ""doc_id"": ""1""}")
             Ask("", "submit", Printer.Id, "Plan", Link, "gsheet", "", "1", "", "100", "", "False")
             Assert.Equal("https://docs.example/spreadsheets/d/1", Stored("files", CloudJob("Plan")))
             Thread.Sleep(500)
-            Assert.Equal(3, Main.SubmittedJobs.Count)
-
-            Dim Reply = Ask("joberror", "submit", Printer.Id, "Fourth", Link, "gsheet", "", "1", "", "100", "", "True")
-            Assert.Contains("Daily Submission Limit Reached", Reply.Last)
-            Assert.False(File.Exists(Link))
+            Assert.Equal(4, Main.SubmittedJobs.Count)
+            Assert.Equal(1, Main.SubmissionCount)
         Finally
             Restore()
         End Try
