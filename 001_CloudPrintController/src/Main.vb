@@ -173,6 +173,10 @@ Module Main
         If Tracing Then MyTrace(Diagnostics.TraceLevel.Info, "", 0)
 
         Dim DateInstalledString As String = ""
+        ' Closed first (which writes them) so they are read again with what the service wrote:
+        ' Mono reads a key from its file only when it is first opened.
+        If PrintersRegistryKey IsNot Nothing Then PrintersRegistryKey.Close()
+        If SystemRegistryKey IsNot Nothing Then SystemRegistryKey.Close()
         ' Opened writable and created when absent, because of the writes below. Where write access
         ' to HKLM is refused, opening for write throws.
         SystemRegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\" & AssemblyCompany & "\Cloud Print Service", True)

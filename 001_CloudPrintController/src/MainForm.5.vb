@@ -249,6 +249,7 @@ Partial Public Class MainForm
 
                     subitem = item.SubItems.Add(item.Tag)
                     subitem.Name = "googleid"
+                    PrinterRegistryKey.Close()
 
                 End If
 
@@ -313,6 +314,9 @@ Partial Public Class MainForm
                     subitem.Name = "googleid"
 
                 End If
+                ' Closed, so the next load reads what the service wrote meanwhile (Mono reads a
+                ' key from its file only when it is first opened).
+                PrinterRegistryKey.Close()
 
             Next
 
@@ -438,11 +442,14 @@ Partial Public Class MainForm
                 PrinterRegistryKey.SetValue("Enabled", 0)
             End If
             PrinterRegistryKey.SetValue("DisplayName", item.SubItems("displayname").Text, RegistryValueKind.String)
+            PrinterRegistryKey.Close()
         Next
 
         ' Uses a fixed pattern with the English culture, whatever the user's locale:
         ' month/day/year and a 24-hour time, with no leading zero on month, day or hour.
         SystemRegistryKey.SetValue("ConfigChange", Now.ToString("M\/d\/yyyy H\:mm\:ss", English), RegistryValueKind.String)
+        ' Written out now: the service reads the key when it starts (Mono writes it seconds later).
+        SystemRegistryKey.Flush()
         ' Status is cached by ServiceController, so it must be refreshed before it is tested.
         Me.ServiceController.Refresh()
 
