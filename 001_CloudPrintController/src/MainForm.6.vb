@@ -497,7 +497,8 @@ Partial Public Class MainForm
             PrinterContextMenuJobs.Visible = True
             PrinterContextMenuJobs.Enabled = True
             PrinterContextMenuSharing.Visible = True
-            PrinterContextMenuSharing.Enabled = True
+            ' Sharing stays a Pro and Enterprise feature (as set in MainFormVisibleChanged).
+            PrinterContextMenuSharing.Enabled = License = LicenseCode.Pro Or License = LicenseCode.Ent
             PrinterContextMenuSuspend.Enabled = True
             PrinterContextMenuSuspend.Visible = True
             If LI.SubItems("Type").Text = Main.PrinterTypes.Disk.ToString() Then
