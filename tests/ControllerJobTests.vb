@@ -1,0 +1,110 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Reflection
+Imports System.Text
+Imports System.Windows.Forms
+Imports CloudPrintController
+
+' The jobs of the Controller's window, run through the handlers its buttons and menus call. The
+' forms need the Controller's System.ServiceProcess stand-in, so each job runs in an AppDomain
+' that finds it in ctrl/ (as in ControllerTests); the commands are read where the service reads
+' them, from a UDP socket on StatusPort + 1.
+<Collection("Service registry")>
+Public Class ControllerJobTests
+
+    Private Shared Function RunInController(ByVal Job As CrossAppDomainDelegate) As Object
+        Dim Setup As New AppDomainSetup With {
+            .ApplicationBase = AppDomain.CurrentDomain.BaseDirectory,
+            .PrivateBinPath = "ctrl",
+            .ConfigurationFile = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile}
+        Dim Domain = AppDomain.CreateDomain("Controller", Nothing, Setup)
+        Try
+            Domain.DoCallBack(Job)
+            Return Domain.GetData("Result")
+        Finally
+            AppDomain.Unload(Domain)
+        End Try
+    End Function
+
+    Private Shared Sub Handler(ByVal Form As Form, ByVal Name As String, Optional ByVal Sender As Object = Nothing)
+        Form.GetType.GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, {Sender, EventArgs.Empty})
+    End Sub
+
+    ''' <summary>A socket where the service would listen, with the Controller sending to it.</summary>
+    Private Shared Function ServiceSocket() As UdpClient
+        Dim Socket As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+        Socket.Client.ReceiveTimeout = 10000
+        Main.StatusPort = CType(Socket.Client.LocalEndPoint, IPEndPoint).Port - 1
+        Return Socket
+    End Function
+
+    Private Shared Function Received(ByVal Socket As UdpClient, ByVal Count As Integer) As String
+        Dim Commands As New List(Of String)
+        For i As Integer = 1 To Count
+            Commands.Add(Encoding.UTF8.GetString(Socket.Receive(Nothing)).Replace(Main.CmdSep, "|"))
+        Next
+        Return String.Join(" / ", Commands)
+    End Function
+
+    ' The Free Edition exports one printer: Accept with two checked is refused before any write.
+    <Fact>
+    Public Sub AcceptKeepsTheFreeEditionToOnePrinter()
+        Assert.Equal("Only one printer may be selected with the Free Edition.", RunInController(AddressOf AcceptTwoPrinters))
+    End Sub
+
+    Private Shared Sub AcceptTwoPrinters()
+        Main.License = Main.LicenseCode.Free
+        Main.OAuth2Authentication = True
+        Main.OAuth2AuthorizationCode = "" : Main.SaveAuthorizationCode = "" : Main.OrigAuthorizationCode = ""
+        Dim Form As New MainForm
+        Form.PollingIntervalBox.Text = "3600"
+        Form.NetworkTimeoutBox.Text = "90"
+        Form.PrinterList.Items.Add("First").Checked = True
+        Form.PrinterList.Items.Add("Second").Checked = True
+        Handler(Form, "AcceptButton_Click")
+        AppDomain.CurrentDomain.SetData("Result", Form.StatusMessage.Text)
+    End Sub
+
+    ' The printer menu's Suspend, Hold and Cancel and the Poll Now button send their commands.
+    <Fact>
+    Public Sub PrinterMenuAndPollNowSendTheirCommands()
+        Assert.Equal("printer|CloudPDF|suspend / printer|CloudPDF|held / printer|CloudPDF|cancel / poll", RunInController(AddressOf PrinterCommands))
+    End Sub
+
+    Private Shared Sub PrinterCommands()
+        Using Service = ServiceSocket()
+            Dim Form As New MainForm
+            ' Selection needs the list's window handle.
+            If Form.PrinterList.Handle = IntPtr.Zero Then Return
+            Form.PrinterList.Items.Add("CloudPDF").Selected = True
+            Handler(Form, "PrinterContextMenuSuspend_Click", Form.PrinterContextMenuSuspend)
+            Handler(Form, "PrinterContextMenuHold_Click", Form.PrinterContextMenuHold)
+            Handler(Form, "PrinterContextMenuCancelJob_Click")
+            Handler(Form, "PollNowButton_Click")
+            AppDomain.CurrentDomain.SetData("Result", Received(Service, 4))
+        End Using
+    End Sub
+
+    ' The job list shows the service's rows; Delete asks the service to delete each selected job
+    ' but one that is printing, then asks for the list again.
+    <Fact>
+    Public Sub JobListDeleteSkipsThePrintingJob()
+        Assert.Equal("Error,Printing / job|CloudPDF|job1|delete / PrinterJobList|CloudPDF", RunInController(AddressOf DeleteJobs))
+    End Sub
+
+    Private Shared Sub DeleteJobs()
+        Using Service = ServiceSocket()
+            Dim Form As New JobListForm With {.PrinterId = "CloudPDF"}
+            If Form.JobList.Handle = IntPtr.Zero Then Return
+            Form.JobListItem(String.Join(Main.CmdSep, "joblistitem", "1;job1", "a.pdf", "ERROR", "application/pdf", "", "", "", "me"))
+            Form.JobListItem(String.Join(Main.CmdSep, "joblistitem", "2;job2", "b.pdf", "IN_PROGRESS", "application/pdf", "", "", "", "me"))
+            Dim Shown = String.Join(",", From Item As ListViewItem In Form.JobList.Items Select Item.SubItems("status").Text)
+            For Each Item As ListViewItem In Form.JobList.Items
+                Item.Selected = True
+            Next
+            Handler(Form, "JobContextMenuDelete_Click")
+            AppDomain.CurrentDomain.SetData("Result", Shown & " / " & Received(Service, 2))
+        End Using
+    End Sub
+
+End Class
