@@ -105,6 +105,8 @@ Partial Public Class MainForm
       BlackListedUsers &= Main.BlackListedUsers(I)
     Next
     SystemRegistryKey.SetValue("BlackListedUsers", BlackListedUsers, RegistryValueKind.String)
+    ' Written out before this process ends (Mono writes the key seconds later).
+    SystemRegistryKey.Flush()
 
     ' The restart runs only when SetAutoStart returns False.
     If Not SetAutoStart(AutoStart) Then
