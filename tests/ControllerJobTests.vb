@@ -107,4 +107,40 @@ Public Class ControllerJobTests
         End Using
     End Sub
 
+    ' Submit sends the chosen file with its options (the paper from the printer's own list) to the
+    ' cloud printer picked from the list the service sent, and keeps the file in the recent-file
+    ' list (here under a test key).
+    <Fact>
+    Public Sub SubmitSendsTheFileToTheChosenPrinter()
+        Dim Document = Path.Combine(Path.GetTempPath, "ControllerJobTests.txt")
+        Assert.Equal("submit|gcp-1|Report|" & Document & "|txt||2|Landscape|100|A4|False " & Document, RunInController(AddressOf SubmitFile))
+    End Sub
+
+    Private Shared Sub SubmitFile()
+        Dim Key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\CloudPrintTests\Controller")
+        Key.CreateSubKey("MRF").Close()
+        Main.SystemRegistryKey = Key
+        Dim Document = Path.Combine(Path.GetTempPath, "ControllerJobTests.txt")
+        File.WriteAllText(Document, "page")
+        Try
+            Using Service = ServiceSocket()
+                Dim Form As New SubmitForm With {.MainForm = New MainForm}
+                If Form.PrinterList.Handle = IntPtr.Zero Then Return
+                Form.IncludeLocalBox.Checked = True
+                Form.PrinterListItem(String.Join(Main.CmdSep, "printerlistitem", "Office", "gcp-1", "GOOGLE", "", "", "", "", "ONLINE", "Office", "A4", "me", "", "", "", "", ""))
+                Form.PrinterList.Items(0).Selected = True
+                Form.FileListBox.Text = Document
+                Form.TitleBox.Text = "Report"
+                Form.CopiesBox.Value = 2
+                Form.LandscapeBox.Checked = True
+                Handler(Form, "SubmitButton_Click")
+                AppDomain.CurrentDomain.SetData("Result", Received(Service, 1) & " " & Key.OpenSubKey("MRF").GetValue("0"))
+            End Using
+        Finally
+            File.Delete(Document)
+            Key.Close()
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\CloudPrintTests\Controller")
+        End Try
+    End Sub
+
 End Class
