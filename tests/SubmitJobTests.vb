@@ -141,7 +141,8 @@ Public Class SubmitJobTests
     End Sub
 
     ' One folder per cloud printer with its id; a PDF dropped there and a spool file (made into a
-    ' PDF with the spool job's copies) are submitted, an excluded extension is not.
+    ' PDF with the spool job's copies) are submitted, an excluded extension is not; a vanished
+    ' file does not stop the queue.
     <Fact>
     Public Sub MonitoredFolderSubmitsFilesAndSpoolFiles()
         Dim Restore = Start()
@@ -165,6 +166,16 @@ Public Class SubmitJobTests
             Assert.Equal(3, Main.GCP.DeserailizeCJT(Stored("tickets", Converted)).print.GetCopies)
             Assert.True(File.Exists(Folder & "setup.ini"))
             Assert.DoesNotContain(Main.GCP.GetPrintJobs(Printer.Id, ""), Function(j) j.Title = "setup.ini")
+
+            ' A file gone before its turn no longer holds up the files queued behind it.
+            Dim Queued As String = Cloud.Data & "/queued/"
+            Directory.CreateDirectory(Queued)
+            File.WriteAllText(Queued & "PrinterId.txt", Printer.Id)
+            File.Copy("/usr/share/cups/data/classified.pdf", Queued & "behind.pdf")
+            Main.PrintJobQueue.Enqueue(Queued & "gone.pdf")
+            Main.PrintJobQueue.Enqueue(Queued & "behind.pdf")
+            Main.ProcessJobQueue()
+            Assert.NotNull(CloudJob("behind.pdf"))
         Finally
             For Each Watcher As FileSystemWatcher In Main.DirectoryMonitors
                 Watcher.Dispose()
