@@ -317,4 +317,29 @@ Public Class SubmitJobTests
         End Try
     End Sub
 
+    ' A held job the Controller lists and releases is printed on its CUPS queue and is done in
+    ' the cloud.
+    <Fact>
+    Public Sub ReleasedHeldJobIsPrinted()
+        Dim Restore = Start()
+        Try
+            Dim Source As String = Path.Combine(Cloud.Data, "held.pdf")
+            File.Copy("/usr/share/cups/data/classified.pdf", Source, True)
+            Ask("", "submit", Printer.Id, "Held", Source, "pdf", "", "1", "", "100", "", "False")
+            Dim Held As Job = CloudJob("Held")
+            Held.GetJobFiles(Main.LocalPrinters.Single(Function(p) p.Name = "CloudPDF"))
+            Held.JobStatus = Job.JobStatusType.HELD
+            Held.SerialzeJob(Main.FileDirectory & Held.Id.Replace("-", "") & ".json")
+            Assert.Contains(Ask("joblistend", "printerjoblist", "CloudPDF+held"), Function(m) m.Contains(Held.Id & ChrW(7) & "Held" & ChrW(7) & "HELD"))
+            Ask("", "job", "CloudPDF", Held.Id, "release")
+            For i As Integer = 1 To 100
+                If CloudJob("Held").JobStatus = Job.JobStatusType.DONE Then Exit For
+                Thread.Sleep(300)
+            Next
+            Assert.Equal(Job.JobStatusType.DONE, CloudJob("Held").JobStatus)
+        Finally
+            Restore()
+        End Try
+    End Sub
+
 End Class
