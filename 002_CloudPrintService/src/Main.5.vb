@@ -413,17 +413,17 @@ Partial Module Main
                 For Each LocalPrinter In LocalPrinters
                     If LocalPrinter.Id = PrinterId Then Exit For
                 Next
-                GCPprinter.JobList = LocalPrinter.GetHeldJobs(False)
+                If LocalPrinter?.Id = PrinterId Then GCPprinter.JobList = LocalPrinter.GetHeldJobs(False)
             ElseIf ArcDownloaded Then
                 For Each LocalPrinter In LocalPrinters
                     If LocalPrinter.Id = PrinterId Then Exit For
                 Next
-                GCPprinter.JobList = LocalPrinter.GetArchivedDownloadedJobs(False)
+                If LocalPrinter?.Id = PrinterId Then GCPprinter.JobList = LocalPrinter.GetArchivedDownloadedJobs(False)
             ElseIf Saved Then
                 For Each LocalPrinter In LocalPrinters
                     If LocalPrinter.Id = PrinterId Then Exit For
                 Next
-                GCPprinter.JobList = LocalPrinter.GetSavedJobs()
+                If LocalPrinter?.Id = PrinterId Then GCPprinter.JobList = LocalPrinter.GetSavedJobs()
             ElseIf ArcSubmitted Then
                 GCPprinter.GetArchivedSubmittedJobs(False)
             Else

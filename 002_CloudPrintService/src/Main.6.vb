@@ -329,6 +329,7 @@ Partial Module Main
         For Each wp In LocalPrinters
             If wp.id = job.PrinterId Then Exit For
         Next
+        If wp?.Id <> job.PrinterId Then Throw New PrintingException("Printer " & job.PrinterId & " is not a local printer.")
 
         ' There is at most one processing thread per printer. If one is already running, no new
         ' thread is started here.
@@ -357,6 +358,7 @@ Partial Module Main
         For Each wp In LocalPrinters
             If wp.id = job.PrinterId Then Exit For
         Next
+        If wp?.Id <> job.PrinterId Then Throw New PrintingException("Printer " & job.PrinterId & " is not a local printer.")
 
         If wp.PrintProcessRunning = False Then
             wp.PrintProcessRunning = True

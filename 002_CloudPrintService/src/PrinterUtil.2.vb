@@ -28,7 +28,8 @@ Partial Public Class PrinterUtil
 
             Dim Page As PageSettings = Job.PrinterSettings.DefaultPageSettings
             Dim Width, Height As Integer
-            If ApplyHardMargins Then
+            ' A driver that tells no printable area (Mono's CUPS printers) has the whole sheet.
+            If ApplyHardMargins AndAlso Page.PrintableArea.Width > 0 Then
                 Width = Page.PrintableArea.Width
                 Height = Page.PrintableArea.Height
                 ' PrintableArea is given for portrait paper.

@@ -104,10 +104,12 @@ Public Class PrinterUtil
         With mJob
             For Each interval In mJob.PageRanges
                 index = index + 1
-                If PageNumber >= interval.start And PageNumber < interval.end Then
+                ' An open end (Nothing) runs to the last page.
+                Dim last As Integer = If(interval.end, mPrintPDFDocument.PrinterSettings.ToPage)
+                If PageNumber >= interval.start And PageNumber < last Then
                     Return PageRangeResult.PrintPage
                 End If
-                If PageNumber = interval.end Then
+                If PageNumber = last Then
                     If index = mJob.PageRanges.Count Then
                         Return PageRangeResult.PrintLastPage
                     Else

@@ -18,7 +18,8 @@ Public Class Sorax
 
     Public Sub OpenPDF(ByVal FileName As String, ByVal UserPassword As String, ByVal OwnerPassword As String)
         ClosePDF()
-        mFileName = FileName
+        ' PDFium is handed the path as it is, so backslashes (MONO_IOMAP) become the system's separator.
+        mFileName = FileName.Replace("\"c, IO.Path.DirectorySeparatorChar)
         mPassword = If(String.IsNullOrEmpty(UserPassword), OwnerPassword, UserPassword)
         OpenReader(72)
         PageCount = mReader.GetPageCount()

@@ -66,7 +66,7 @@ Namespace GoogleCloudPrint
                     ' Copies are capped at the driver's maximum. The capped value is written back
                     ' into the cloud ticket, so every later GetCopies call returns the capped
                     ' number.
-                    If CloudTicket.print.GetCopies > PrinterSettings.MaximumCopies Then CloudTicket.print.SetCopies(PrinterSettings.MaximumCopies)
+                    If CloudTicket.print.GetCopies > PrinterSettings.MaximumCopies AndAlso PrinterSettings.MaximumCopies > 0 Then CloudTicket.print.SetCopies(PrinterSettings.MaximumCopies)
                     If Tracing Then MyTrace(TraceLevel.Info, "         cticket.copies=" & CloudTicket.print.GetCopies.ToString, 0)
                     PrinterSettings.Copies = CloudTicket.print.GetCopies
                     JobTicket.CopyCount = CloudTicket.print.GetCopies

@@ -76,9 +76,9 @@ Namespace GoogleCloudPrint
         End Enum
 
         Private Shared ReadOnly ContentTypes As New Dictionary(Of DocumentTypes, String) From {
-            {DocumentTypes.NOTSET, "application/octet-stream"}, {DocumentTypes.PDF, "application/pdf"},
-            {DocumentTypes.XPS, "application/vnd.ms-xpsdocument"}, {DocumentTypes.OXPS, "application/oxps"},
-            {DocumentTypes.RAW, "application/octet-stream"}, {DocumentTypes.URL, "url"},
+            {DocumentTypes.RAW, "application/octet-stream"}, {DocumentTypes.NOTSET, "application/octet-stream"},
+            {DocumentTypes.PDF, "application/pdf"}, {DocumentTypes.XPS, "application/vnd.ms-xpsdocument"},
+            {DocumentTypes.OXPS, "application/oxps"}, {DocumentTypes.URL, "url"},
             {DocumentTypes.GDOC, "url"}, {DocumentTypes.GSHEET, "url"},
             {DocumentTypes.TXT, "text/plain"}, {DocumentTypes.HTML, "text/html"},
             {DocumentTypes.DOC, "application/msword"}, {DocumentTypes.DOCX, "application/vnd.openxmlformats-officedocument.wordprocessingml.document"},
@@ -90,7 +90,8 @@ Namespace GoogleCloudPrint
 
         ''' <summary>
         ''' Sets DocType and ContentType from a file extension ("pdf", ".PDF") or a content type
-        ''' ("application/pdf"). Anything unknown is NOTSET, sent as application/octet-stream.
+        ''' ("application/pdf"). Anything unknown is NOTSET, sent as application/octet-stream; that
+        ''' content type comes back as RAW (listed first), printer data sent to the printer as it is.
         ''' </summary>
         Public Sub SetDocType(ByVal Type As String)
             Type = Util.NS(Type).Trim.TrimStart("."c)

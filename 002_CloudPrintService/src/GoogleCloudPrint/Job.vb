@@ -108,7 +108,7 @@ Partial Public Class Job
     ''' The URL to which the print ticket file can be downloaded
     ''' </summary>
     ''' <remarks></remarks>
-    Public TicketUrl As String
+    Public TicketUrl As String = ""
 
     ''' <summary>
     ''' The local path name to store the job print ticket file
@@ -354,17 +354,16 @@ Partial Public Class Job
                       ControlChars.CrLf & "printer:" & Me.PrinterId.ToString() & _
                       ControlChars.CrLf & "  email:" & Me.EmailRecipients.ToString() & _
                       ControlChars.CrLf & " status:" & Me.Status.ToString & _
-                      ControlChars.CrLf & "semstat>" & Me.SemanticState.ToString & _
-                      "fileurl:" & Me.FileUrl.ToString() & _
+                      ControlChars.CrLf & "semstat>" & Me.SemanticState?.ToString & _
+                      ControlChars.CrLf & "fileurl:" & Me.FileUrl.ToString() & _
                       ControlChars.CrLf & "tickurl:" & Me.TicketUrl.ToString() & _
                       ControlChars.CrLf & "errorcd:" & Me.ErrorCode.ToString() & _
                       ControlChars.CrLf & "created:" & Me.CreateDate.ToString() & _
                       ControlChars.CrLf & "updated:" & Me.UpdateDate.ToString() & _
                       ControlChars.CrLf & "statupd:" & Me.StatusUpdateTime.ToString() & _
                       ControlChars.CrLf & "   tags:" & ControlChars.CrLf
-        ' Tags must be assigned before this runs. An empty array gives UBound -1 and lists no
-        ' tags.
-        For TagsIndex As Integer = 0 To UBound(Me.Tags)
+        ' No tags, or an empty array (UBound -1), lists no tags.
+        For TagsIndex As Integer = 0 To UBound(If(Me.Tags, New String() {}))
             Returnvalue &= "    " & Me.Tags(TagsIndex) & ControlChars.CrLf
         Next TagsIndex
 

@@ -22,7 +22,7 @@ Public Class PageRangeTicketItem
         ' other items.
         Dim Ret As String = " pagerange:" + vbNewLine
         For Each PageRange As PageRangeInterval In interval
-            Ret += "           start=" + PageRange.start.ToString() + ";end=" + PageRange.end.ToString() + vbNewLine
+            Ret += "           start=" + PageRange.start.ToString() + ";end=" + If(PageRange.end, "notset").ToString() + vbNewLine
         Next
         Return Ret
     End Function
