@@ -330,9 +330,10 @@ Public Class PrinterUtil
         ' Each rendered page is also kept as a TIFF for the fax body, named by replacing ".pdf" in
         ' the job path. For example, job.pdf page 3 becomes job-page3.tiff. String.Replace is
         ' case-sensitive, so the path must contain ".pdf" in lowercase. The paths are kept in
-        ' print order for FaxFinish.
+        ' print order for FaxFinish. Image.Save hands the path to native code as it is, so
+        ' backslashes (MONO_IOMAP) become the system's separator.
         If mPrinter.IsMSFax Then
-            Dim pagefile As String = mJob.FilePath.Replace(".pdf", "-page" & mCurrentPage.ToString & ".tiff")
+            Dim pagefile As String = mJob.FilePath.Replace(".pdf", "-page" & mCurrentPage.ToString & ".tiff").Replace("\"c, Path.DirectorySeparatorChar)
             page.Save(pagefile, ImageFormat.Tiff)
             mFaxPageFiles.Add(pagefile)
         End If
