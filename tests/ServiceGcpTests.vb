@@ -68,7 +68,7 @@ Public Class ServiceGcpTests
     ''' Points the service at the stand-in, stores an authorization code as the Controller does,
     ''' reads the configuration and signs in; gives back a step that restores the key.
     ''' </summary>
-    Private Function SignIn() As Action
+    Friend Shared Function SignIn(ByVal Cloud As CloudPrintServerFixture) As Action
         Dim Key As RegistryKey = Registry.LocalMachine.CreateSubKey(KeyName)
         Dim Values As New Dictionary(Of String, Object) From {
             {"UseOAuth2", 1}, {"OAuth2AuthCode", CloudPrintService.Util.EncryptString("4/test")}, {"OAuth2RefreshToken", "update"},
@@ -100,7 +100,7 @@ Public Class ServiceGcpTests
     ' kept in the registry; the next sign-in refreshes both and keeps the robot.
     <Fact>
     Public Sub OAuth2LoginCreatesTheRobotAccount()
-        Dim Restore = SignIn()
+        Dim Restore = SignIn(Cloud)
         Try
             Dim Key As RegistryKey = Main.SystemRegistryKey
             Dim Refresh As String = CloudPrintService.Util.DecryptString(Key.GetValue("OAuth2RefreshToken"))
@@ -125,7 +125,7 @@ Public Class ServiceGcpTests
     ' A token the cloud does not know is answered 403, which sends the service back to sign-in.
     <Fact>
     Public Sub UnknownTokenLeadsToReLogin()
-        Dim Restore = SignIn()
+        Dim Restore = SignIn(Cloud)
         Try
             Main.GCP.OAuth2UserTokens.access_token = "revoked"
             Main.ProgramState = Main.ProgramStates.ProcessJobs
@@ -142,7 +142,7 @@ Public Class ServiceGcpTests
     ' the printer then fetches and downloads.
     <Fact>
     Public Sub PrinterRegistrationAndJobNotification()
-        Dim Restore = SignIn()
+        Dim Restore = SignIn(Cloud)
         Dim TestKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\CloudPrintGcpTests\Printers")
         Dim Jabber As JabberChannel = Nothing
         Try

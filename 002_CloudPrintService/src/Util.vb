@@ -86,6 +86,8 @@ Partial Module Util
         Dim Desc As String = ""
         Dim e As Exception = ex
         While e IsNot Nothing
+            ' A wrapper with no message of its own (Throw New Exception("", ex)) gives its cause's.
+            If e.Message.Length = 0 AndAlso e.InnerException IsNot Nothing Then e = e.InnerException : Continue While
             If Desc.Length Then Desc &= If(ForUser, vbNewLine, " | ")
             If WithType Then Desc &= e.GetType.Name & ": "
             Desc &= e.Message
