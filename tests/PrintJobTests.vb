@@ -152,6 +152,7 @@ Public Class PrintJobTests
             Ticket.print.SetOrientation(OrientationOption.OrientationType.LANDSCAPE)
             Ticket.print.page_range = New PageRangeTicketItem
             Ticket.print.page_range.interval.Add(New PageRangeInterval(2))
+            Main.AlarmsEnabled = True
             Dim Since As Date = Now
             Dim Id = Submit(Local, WritePdf(3), "application/pdf", Ticket)
             Main.ProcessPrinters()
@@ -160,8 +161,11 @@ Public Class PrintJobTests
             Assert.Equal(4, Done.PageCount)
             Assert.Equal(4, Local.PageCount)
             Assert.NotNull(CupsPdf(Since, Function(Pages, Landscape) Pages = 2 AndAlso Landscape))
-            Assert.Contains(Messages, Function(m) m.StartsWith("jobdone" & Main.CmdSep & "Job '"))
+            Dim Sent = Messages()
+            Assert.Contains(Sent, Function(m) m.StartsWith("jobdone" & Main.CmdSep & "Job '"))
+            Assert.Contains("alarm", Sent)
         Finally
+            Main.AlarmsEnabled = False
             Undo()
         End Try
     End Sub
@@ -234,8 +238,8 @@ Public Class PrintJobTests
         End Try
     End Sub
 
-    ' A Disk printer (a Pro licence feature) keeps the job and its JSON in Archives\Saved and logs
-    ' it; without that licence it saves nothing.
+    ' A Disk printer (a Pro licence feature) keeps the job and its JSON in Archives\Saved, logs
+    ' it and archives the download; without that licence it saves nothing.
     <Fact>
     Public Sub DiskPrinterSavesTheJob()
         Dim Undo = Start()
@@ -246,13 +250,21 @@ Public Class PrintJobTests
             Dim Saved As String = Main.FileDirectory & "Archives\Saved\"
             Assert.False(Directory.Exists(Saved))
             Main.License = Main.LicenseCode.Pro
+            Main.ArchiveDownloaded = True
             Id = Submit(Printer("Disk"), WritePdf(1), "application/pdf")
             Main.ProcessPrinters()
             Assert.Equal("DONE", CloudJob(Id).Status)
             Assert.True(File.Exists(Saved & Id.Replace("-", "") & ".pdf"))
             Assert.Equal(Id, Printer("Disk").GetSavedJobs.Single.Id)
             Assert.Contains(Id, File.ReadAllText(Directory.GetFiles(Main.FileDirectory & "Log Files\", "disk-*.log").Single))
+            ' The download archive keeps it for a reprint, which sends nothing to the cloud.
+            Dim Local = Printer("Disk")
+            Assert.Equal(Id, Local.GetArchivedDownloadedJobs(False).Single.Id)
+            Main.JobCommand(Local.Id, Id, "reprintarcdl")
+            Assert.True(WaitFor(Function() Local.JobCount = 3 AndAlso Not Local.PrintProcessRunning))
+            Assert.Equal("DONE", CloudJob(Id).Status)
         Finally
+            Main.ArchiveDownloaded = False
             Main.LogToDisk = False
             Undo()
         End Try
