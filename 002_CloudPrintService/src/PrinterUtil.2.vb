@@ -28,8 +28,9 @@ Partial Public Class PrinterUtil
 
             Dim Page As PageSettings = Job.PrinterSettings.DefaultPageSettings
             Dim Width, Height As Integer
-            ' A driver that tells no printable area (Mono's CUPS printers) has the whole sheet.
-            If ApplyHardMargins AndAlso Page.PrintableArea.Width > 0 Then
+            ' A driver that gives no printable area for the paper (Mono's for a custom size)
+            ' prints on the whole sheet.
+            If ApplyHardMargins AndAlso Not Page.PrintableArea.IsEmpty Then
                 Width = Page.PrintableArea.Width
                 Height = Page.PrintableArea.Height
                 ' PrintableArea is given for portrait paper.
