@@ -171,7 +171,8 @@ Public Class PrintJobTests
     End Sub
 
     ' With XMPP on, the push starts the printer's thread and a RAW job goes to the queue through
-    ' the winspool stand-in; a dropped link is restarted and the next push is still served.
+    ' the winspool stand-in; a ping keeps the link, a dropped one is restarted and the next push
+    ' is still served.
     <Fact>
     Public Sub PushedRawJobPrintsAndDroppedLinkIsRestarted()
         Dim Undo = Start()
@@ -189,6 +190,9 @@ Public Class PrintJobTests
             Assert.True(WaitFor(Function() CloudJob(Id).Status = "DONE"), CloudJob(Id).Status)
             Assert.NotNull(CupsPdf(Since, Function(Pages, Landscape) Pages = 1))
 
+            Main.Jabber.Ping()
+            Thread.Sleep(500)
+            Assert.True(Main.Jabber.Connected, "ping dropped the link")
             Dim First As JabberChannel = Main.Jabber
             Dim Client = CType(GetType(JabberChannel).GetField("Client", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(First), TcpClient)
             Client.Client.Shutdown(SocketShutdown.Both)
