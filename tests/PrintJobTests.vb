@@ -48,6 +48,7 @@ Public Class PrintJobTests
         Status.Client.ReceiveTimeout = 100
         Main.IPSendPoint.Port = CType(Status.Client.LocalEndPoint, IPEndPoint).Port
         Return Sub()
+                   Main.JabberReconnect = 0
                    If Main.Jabber IsNot Nothing Then Main.Jabber.Close()
                    Main.Jabber = Nothing
                    Status.Close()
@@ -352,9 +353,8 @@ Public Class PrintJobTests
             Assert.Equal("HELD", CloudJob(Second).Status)
             WaitFor(Function() Not Local.PrintProcessRunning)
             Main.UpdatePrinter(Local.Name, "printheld")
-            Assert.True(WaitFor(Function() CloudJob(Second).Status = "DONE"))
+            Assert.True(WaitFor(Function() CloudJob(Second).Status = "DONE" AndAlso Not Local.PrintProcessRunning))
             Assert.Empty(Local.GetHeldJobs(False))
-            WaitFor(Function() Not Local.PrintProcessRunning)
             Main.UpdatePrinter(Local.Name, "held")
             WaitFor(Function() Not Local.PrintProcessRunning)
 
