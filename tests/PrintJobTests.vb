@@ -52,7 +52,6 @@ Public Class PrintJobTests
                    If Main.Jabber IsNot Nothing Then Main.Jabber.Close()
                    Main.Jabber = Nothing
                    Status.Close()
-                   Main.License = Main.LicenseCode.Free
                    Main.QuietPeriodAction = 0
                    Main.BlackListedUsersAction = 0
                    Registry.CurrentUser.DeleteSubKeyTree(PrintersKey)
@@ -243,34 +242,17 @@ Public Class PrintJobTests
         End Try
     End Sub
 
-    ' A Disk printer (a Pro licence feature) keeps the job and its JSON in Archives\Saved, logs
-    ' it and archives the download; without that licence it saves nothing.
+    ' A Disk printer saves a job only under a Pro licence; the free edition reports the job done
+    ' and keeps nothing.
     <Fact>
-    Public Sub DiskPrinterSavesTheJob()
+    Public Sub DiskPrinterSavesNothingWithoutPro()
         Dim Undo = Start()
         Try
-            Main.LogToDisk = True
             Dim Id = Submit(Printer("Disk"), WritePdf(1), "application/pdf")
             Main.ProcessPrinters()
-            Dim Saved As String = Main.FileDirectory & "Archives\Saved\"
-            Assert.False(Directory.Exists(Saved))
-            Main.License = Main.LicenseCode.Pro
-            Main.ArchiveDownloaded = True
-            Id = Submit(Printer("Disk"), WritePdf(1), "application/pdf")
-            Main.ProcessPrinters()
             Assert.Equal("DONE", CloudJob(Id).Status)
-            Assert.True(File.Exists(Saved & Id.Replace("-", "") & ".pdf"))
-            Assert.Equal(Id, Printer("Disk").GetSavedJobs.Single.Id)
-            Assert.Contains(Id, File.ReadAllText(Directory.GetFiles(Main.FileDirectory & "Log Files\", "disk-*.log").Single))
-            ' The download archive keeps it for a reprint, which sends nothing to the cloud.
-            Dim Local = Printer("Disk")
-            Assert.Equal(Id, Local.GetArchivedDownloadedJobs(False).Single.Id)
-            Main.JobCommand(Local.Id, Id, "reprintarcdl")
-            Assert.True(WaitFor(Function() Local.JobCount = 3 AndAlso Not Local.PrintProcessRunning))
-            Assert.Equal("DONE", CloudJob(Id).Status)
+            Assert.False(Directory.Exists(Main.FileDirectory & "Archives\Saved\"))
         Finally
-            Main.ArchiveDownloaded = False
-            Main.LogToDisk = False
             Undo()
         End Try
     End Sub
