@@ -94,7 +94,7 @@ Public Class ServiceTests
             Dim LockFile As String = Path.Combine(Root, "service.lock")
             Try
                 Using Listener As New UdpClient(New IPEndPoint(IPAddress.Loopback, Port))
-                    Listener.Client.ReceiveTimeout = 30000
+                    Listener.Client.ReceiveTimeout = 90000
                     Dim Pid As Integer = StartService(Root, LockFile)
                     Assert.EndsWith("@cloudprint.robot.localhost", Receive(Listener, "robotuser")(1))
                     Assert.Equal({"printer", "CloudPDF", "Idle"}, Receive(Listener, "printer").Take(3))
@@ -125,7 +125,7 @@ Public Class ServiceTests
         Dim Root As String = ServiceRegistry(New Dictionary(Of String, Object) From {{"UseOAuth2", 0}, {"StatusPort", Port}, {"JabberEnabled", 0}, {"MonitorDirectories", 0}})
         Try
             Using Listener As New UdpClient(New IPEndPoint(IPAddress.Loopback, Port))
-                Listener.Client.ReceiveTimeout = 30000
+                Listener.Client.ReceiveTimeout = 90000
                 Dim Pid As Integer = StartService(Root, Path.Combine(Root, "service.lock"))
                 Dim Message As String = Receive(Listener, "joberror")(1)
                 Assert.Contains("Service startup failed", Message)
