@@ -418,7 +418,7 @@ Module Main
         SmtpSender = DecryptString(SystemRegistryKey.GetValue("SmtpSender", ""))
         If Tracing Then MyTrace(Diagnostics.TraceLevel.Info, "     smtpsender=" & SmtpSender, 0)
 
-        SmtpFrom = DecryptString(SystemRegistryKey.GetValue("Smtpfrom", ""))
+        SmtpFrom = DecryptString(SystemRegistryKey.GetValue("SmtpFrom", ""))
         If Tracing Then MyTrace(Diagnostics.TraceLevel.Info, "       smtpfrom=" & SmtpFrom, 0)
 
         SmtpSubject = SystemRegistryKey.GetValue("SmtpSubject", "Cloud Print for Windows Print Job")
