@@ -41,7 +41,7 @@ Public Class ControllerTests
             Key.SetValue("StatusPort", 17300, RegistryValueKind.DWord)
             Key.SetValue("AutoLandscape", 0, RegistryValueKind.DWord)
             Key.SetValue("LoginPassword", Util.EncryptString("secret word"))
-            Key.SetValue("Smtpfrom", Util.EncryptString("from@example.com"))
+            Key.SetValue("SmtpFrom", Util.EncryptString("from@example.com"))
             Key.SetValue("LicenseKey", "")
         End Using
         Main.ReadConfiguration()
