@@ -65,19 +65,6 @@ Partial Module Util
         End Try
     End Function
 
-    ''' <summary>
-    ''' A port is excluded when it matches an ExcludedPorts entry, which may hold wildcards
-    ''' ("*.PDF") or be the start of the port name ("FOXIT").
-    ''' </summary>
-    Public Function IsExcludedPort(ByVal PortName As String) As Boolean
-        If ExcludedPrinterPorts Is Nothing OrElse PortName Is Nothing Then Return False
-        For Each Port As String In ExcludedPrinterPorts
-            If Port.Length = 0 Then Continue For
-            If PortName Like Port OrElse PortName.StartsWith(Port) Then Return True
-        Next
-        Return False
-    End Function
-
     Public Function EditDisplayName(ByVal Name As String) As Boolean
         Return Name.Trim.Length > 0 AndAlso Name.IndexOfAny("\/:*?""<>|,!".ToCharArray) < 0
     End Function

@@ -99,19 +99,6 @@ Partial Module Main
     End Function
 
     ''' <summary>
-    ''' A port is excluded when it matches an ExcludedPorts entry, which may hold wildcards
-    ''' ("*.PDF") or be the start of the port name ("FOXIT"), as in the controller's list.
-    ''' </summary>
-    Public Function IsExcludedPort(ByVal PortName As String) As Boolean
-        If ExcludedPrinterPorts Is Nothing OrElse PortName Is Nothing Then Return False
-        For Each Port As String In ExcludedPrinterPorts
-            If Port.Length = 0 Then Continue For
-            If PortName Like Port OrElse PortName.StartsWith(Port) Then Return True
-        Next
-        Return False
-    End Function
-
-    ''' <summary>
     ''' Pairs each enabled local printer with its cloud registration, by id, or by name when it
     ''' has none yet. Matched cloud printers are taken out of GcpPrinters, so what is left there is
     ''' not wanted any more.
