@@ -107,6 +107,30 @@ Public Class ControllerJobTests
         End Using
     End Sub
 
+    ' The service's status datagrams, as ProcessMessages hands them on: jobdone shows its balloon
+    ' and status line, alarm offers Cancel Notification in the tray menu, which takes it back.
+    <Fact>
+    Public Sub StatusMessagesShowTheJobAndTheAlarm()
+        Assert.Equal("Job 7 printed True False", RunInController(AddressOf StatusMessages))
+    End Sub
+
+    Private Shared Sub StatusMessages()
+        Main.AlarmsEnabled = True
+        Dim Form As New MainForm
+        Dim Queue = CType(GetType(MainForm).GetField("MessageQueue", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Form), BlockingQueue(Of String))
+        Queue.Enqueue("jobdone" & Main.CmdSep & "Job 7 printed")
+        Queue.Enqueue("alarm")
+        ' The queue is stopped once the alarm is handled (or after ten seconds), ending the loop.
+        Threading.Tasks.Task.Run(Sub()
+                                     Threading.SpinWait.SpinUntil(Function() Form.ContextMenuCancelAlarm.Enabled, 10000)
+                                     Queue.Stop()
+                                 End Sub)
+        Form.ProcessMessages()
+        Dim Offered = Form.ContextMenuCancelAlarm.Enabled
+        Handler(Form, "ContextMenuCancelAlarm_Click")
+        AppDomain.CurrentDomain.SetData("Result", Form.StatusMessage.Text & " " & Offered & " " & Form.ContextMenuCancelAlarm.Enabled)
+    End Sub
+
     ' Submit sends the chosen file with its options (the paper from the printer's own list) to the
     ' cloud printer picked from the list the service sent, and keeps the file in the recent-file
     ' list (here under a test key).

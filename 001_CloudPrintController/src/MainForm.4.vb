@@ -35,8 +35,8 @@ Partial Public Class MainForm
         ' A restart always shows the window, even when StartMinimized is set.
         If StartMinimized And Not Restart Then
 
-            Me.Visible = False
             Me.ShowInTaskbar = False
+            Me.Visible = False
 
         Else
 
@@ -164,8 +164,8 @@ Partial Public Class MainForm
         ' With MinimizeToTaskTray set, minimizing hides the form and its taskbar button, leaving
         ' only the tray icon.
         If WindowState = FormWindowState.Minimized AndAlso MinimizeToTaskTray Then
-            Me.Visible = False
             ShowInTaskbar = False
+            Me.Visible = False
         End If
 
     End Sub

@@ -373,10 +373,10 @@ Partial Public Class MainForm
         If Tracing Then MyTrace(TraceLevel.Info)
         If PrinterLoadInProgress Then Return
 
+        Me.ShowInTaskbar = False
         Me.Visible = False
         ' Resetting to Normal means the next time the form is shown it is not minimized.
         Me.WindowState = FormWindowState.Normal
-        Me.ShowInTaskbar = False
     End Sub
 
     Private Sub AcceptButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AcceptConfigButton.Click

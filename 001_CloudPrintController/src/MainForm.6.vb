@@ -291,7 +291,14 @@ Partial Public Class MainForm
         End If
     End Sub
 
+    Delegate Sub _DisplayTrayMessage(ByVal Message As String, ByVal Icon As ToolTipIcon)
     Friend Sub DisplayTrayMessage(ByVal Message As String, Optional ByVal Icon As ToolTipIcon = ToolTipIcon.Info)
+        ' ProcessMessages runs on a thread-pool thread; Mono draws the balloon as a window of the
+        ' calling thread, so it is shown from the UI thread.
+        If PrinterList.InvokeRequired Then
+            Me.Invoke(New _DisplayTrayMessage(AddressOf DisplayTrayMessage), New Object() {Message, Icon})
+            Exit Sub
+        End If
         If Util.Tracing Then Util.MyTrace(TraceLevel.Info, Message, 0)
         TrayIcon.BalloonTipTitle = "Cloud Print Service"
         TrayIcon.BalloonTipText = Message
