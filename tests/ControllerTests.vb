@@ -117,6 +117,7 @@ Public Class ControllerTests
             Assert.False(Domain.GetData("CheckForUpdates"))
             Assert.False(Domain.GetData("AutoLandscape"))
             Assert.Equal("sender@example.com", Domain.GetData("SmtpSender"))
+            Assert.True(Domain.GetData("AutoStart"))
         Finally
             AppDomain.Unload(Domain)
         End Try
@@ -129,6 +130,9 @@ Public Class ControllerTests
         Main.CheckForUpdates = False
         Main.AutoLandscape = False
         Main.SmtpSender = "sender@example.com"
+        ' Start on login is the Run key's value, as Windows keeps it.
+        Dim RunKey = Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run")
+        Main.AutoStart = True
         ' The dialog's proxy boxes give "" when no proxy is set.
         Main.HttpProxyUser = ""
         Main.HttpProxyPassword = ""
@@ -147,12 +151,16 @@ Public Class ControllerTests
         Main.CheckForUpdates = True
         Main.AutoLandscape = True
         Main.SmtpSender = ""
+        Main.AutoStart = False
         Main.ReadConfiguration()
         Domain.SetData("StatusPort", Main.StatusPort)
         Domain.SetData("PageFormattingMode", Main.PageFormattingMode)
         Domain.SetData("CheckForUpdates", Main.CheckForUpdates)
         Domain.SetData("AutoLandscape", Main.AutoLandscape)
         Domain.SetData("SmtpSender", Main.SmtpSender)
+        Domain.SetData("AutoStart", Main.AutoStart)
+        RunKey.DeleteValue("Cloud Print Service Controller")
+        RunKey.Close()
     End Sub
 
 End Class
