@@ -40,18 +40,6 @@ Partial Module Util
     End Function
 
     ''' <summary>
-    ''' The list and registry name of a local printer; a network printer "\\server\name" becomes
-    ''' "name on server", since a registry key name cannot hold "\".
-    ''' </summary>
-    Public Function CreatePrinterGCPName(ByVal PrinterName As String, ByVal Info As PRINTER_INFO_2) As String
-        If PrinterName.StartsWith("\\") Then
-            Dim Parts() As String = PrinterName.TrimStart("\"c).Split("\"c)
-            If Parts.Length > 1 Then Return Parts(Parts.Length - 1) & " on " & Parts(0)
-        End If
-        Return PrinterName
-    End Function
-
-    ''' <summary>
     ''' Asks whether the settings are valid without hanging on a printer that does not answer:
     ''' one that has not answered within NetworkTimeout counts as invalid.
     ''' </summary>

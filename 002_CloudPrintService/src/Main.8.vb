@@ -86,19 +86,6 @@ Partial Module Main
     End Sub
 
     ''' <summary>
-    ''' The registry and cloud name of a spooler printer, as the controller lists it: its own
-    ''' name, or "name on server" for a network printer "\\server\name" (a registry key name
-    ''' cannot hold "\").
-    ''' </summary>
-    Public Function CreatePrinterGCPName(ByVal PrinterName As String, ByVal Info As PrinterInterOp.PRINTER_INFO_2) As String
-        If PrinterName.StartsWith("\\") Then
-            Dim Parts() As String = PrinterName.TrimStart("\"c).Split("\"c)
-            If Parts.Length > 1 Then Return Parts(Parts.Length - 1) & " on " & Parts(0)
-        End If
-        Return PrinterName
-    End Function
-
-    ''' <summary>
     ''' Pairs each enabled local printer with its cloud registration, by id, or by name when it
     ''' has none yet. Matched cloud printers are taken out of GcpPrinters, so what is left there is
     ''' not wanted any more.

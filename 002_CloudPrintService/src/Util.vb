@@ -362,4 +362,17 @@ Partial Module Util
         Return False
     End Function
 
+    ''' <summary>
+    ''' The registry and cloud name of a spooler printer, the same in both programs: its own
+    ''' name, or "name on server" for a network printer "\\server\name" (a registry key name
+    ''' cannot hold "\").
+    ''' </summary>
+    Public Function CreatePrinterGCPName(ByVal PrinterName As String, ByVal Info As PrinterInterOp.PRINTER_INFO_2) As String
+        If PrinterName.StartsWith("\\") Then
+            Dim Parts() As String = PrinterName.TrimStart("\"c).Split("\"c)
+            If Parts.Length > 1 Then Return Parts(Parts.Length - 1) & " on " & Parts(0)
+        End If
+        Return PrinterName
+    End Function
+
 End Module
