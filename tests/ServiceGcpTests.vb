@@ -161,6 +161,8 @@ Public Class ServiceGcpTests
             Assert.Equal(Local.Id, Registered.Id)
             Assert.Equal("2.0", Registered.GcpVersion)
             Assert.NotEmpty(Registered.CapabilitiesCDD.printer.GetMediaTypesCollection)
+            ' The Controller offers the first paper name as the printer's default.
+            Assert.Equal(Registered.CapabilitiesCDD.printer.GetMediaTypesCollection.Single(Function(m) m.is_default).GetDisplayName, Registered.PaperNames.Split(";"c)(0))
 
             Dim Notified As New ManualResetEvent(False), Connected As New ManualResetEvent(False)
             Dim Named As String = ""

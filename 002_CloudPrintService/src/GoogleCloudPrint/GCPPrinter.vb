@@ -78,7 +78,7 @@ Namespace GoogleCloudPrint
             Dim Serializer As JsonSerializer = JsonSerializer.Create(Interfaces.JsonSettings)
             If TypeOf Caps Is JObject AndAlso Caps("printer") IsNot Nothing Then
                 CapabilitiesCDD = Caps.ToObject(Of DeviceDescription.CloudDeviceDescription)(Serializer)
-                PaperNames = String.Join(";", CapabilitiesCDD.printer.GetMediaTypesCollection.Select(Function(m) m.GetDisplayName))
+                PaperNames = String.Join(";", CapabilitiesCDD.printer.GetMediaTypesCollection.OrderBy(Function(m) Not m.is_default).Select(Function(m) m.GetDisplayName))
             ElseIf TypeOf Caps Is JArray Then
                 Capabilities = Caps.ToObject(Of List(Of Capabilities.PrinterCapability))(Serializer)
                 Dim Media = GetCapability("psk:PageMediaSize")
