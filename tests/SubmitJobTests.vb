@@ -114,8 +114,8 @@ Public Class SubmitJobTests
             Assert.Contains("""vendor_id"":""A4""", Stored("tickets", Sent))
             Assert.False(File.Exists(Source))
 
-            Ask("", "submit", Printer.Id, "Page", "http://127.0.0.1/page.html", "url", "", "1", "", "100", "", "False")
-            Assert.Equal("http://127.0.0.1/page.html", Stored("files", CloudJob("Page")))
+            Ask("", "submit", Printer.Id, "Page", "http://127.0.0.1/report.pdf", "url", "", "1", "", "100", "", "False")
+            Assert.Equal("http://127.0.0.1/report.pdf", Stored("files", CloudJob("Page")))
             Dim Note As String = Path.Combine(Cloud.Data, "note.txt")
             File.WriteAllText(Note, "first" & vbCrLf & "second")
             Ask("", "submit", Printer.Id, "Note", Note, "txt", "", "1", "", "100", "", "False")

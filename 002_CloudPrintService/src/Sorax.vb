@@ -67,9 +67,11 @@ Public Class Sorax
     End Function
 
     ''' <summary>
-    ''' True when the first page is wider than it is high.
+    ''' True when the first page is wider than it is high; False for what is no local file (a
+    ''' URL job's address).
     ''' </summary>
     Public Function IsPDFLandscape(ByVal FileName As String) As Boolean
+        If Not IO.File.Exists(NativePath(FileName)) Then Return False
         Using Reader = DocLib.Instance.GetDocReader(NativePath(FileName), New PageDimensions(1.0))
             Using PageReader = Reader.GetPageReader(0)
                 Return PageReader.GetPageWidth() > PageReader.GetPageHeight()
