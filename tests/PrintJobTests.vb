@@ -355,6 +355,58 @@ Public Class PrintJobTests
         End Try
     End Sub
 
+    ' While a job prints, the controller hears that its printer is Printing; the printer menu's
+    ' Cancel then stops that job, which the cloud gets as ERROR.
+    <Fact>
+    Public Sub PrintingJobIsShownAndCancelled()
+        Dim Undo = Start()
+        Try
+            Dim Local = Printer("Windows")
+            Dim Id = Submit(Local, WritePdf(60), "application/pdf")
+            Main.ProcessPrinter(Local.Id)
+            Assert.True(WaitFor(Function() Local.Status = "Printing"))
+            Assert.Contains(Messages(), Function(m) m.StartsWith("printer" & Main.CmdSep & Local.Name & Main.CmdSep & "Printing"))
+            Main.UpdatePrinter(Local.Name, "cancel")
+            Assert.True(WaitFor(Function() Not Local.PrintProcessRunning AndAlso CloudJob(Id).Status = "ERROR"))
+        Finally
+            Undo()
+        End Try
+    End Sub
+
+    ' A monochrome job on the colour queue comes out black and white at the Monochrome Threshold:
+    ' a dark gray page (under half) prints black.
+    <Fact>
+    Public Sub MonochromeThresholdPrintsBlackAndWhite()
+        Dim Undo = Start()
+        Try
+            Main.MonochromeThreshold = 5
+            Dim Gray As String = Path.Combine(Cloud.Data, "gray.pdf")
+            Using Doc As New PdfSharp.Pdf.PdfDocument
+                Dim Page = Doc.AddPage()
+                Using g = PdfSharp.Drawing.XGraphics.FromPdfPage(Page)
+                    g.DrawRectangle(New PdfSharp.Drawing.XSolidBrush(PdfSharp.Drawing.XColor.FromArgb(80, 80, 80)), 0, 0, Page.Width.Point, Page.Height.Point)
+                End Using
+                Doc.Save(Gray)
+            End Using
+            Dim Ticket As New CloudJobTicket
+            Ticket.print.SetColor(ColorOption.ColorType.STANDARD_MONOCHROME, "")
+            Dim Since As Date = Now
+            Dim Id = Submit(Printer("Windows"), Gray, "application/pdf", Ticket)
+            Main.ProcessPrinters()
+            Assert.Equal("DONE", CloudJob(Id).Status)
+            Dim Printed = CupsPdf(Since, Function(Pages, Landscape) Pages = 1)
+            Dim Reader As New Sorax
+            Reader.OpenPDF(Printed, Nothing, Nothing)
+            Using Canvas As New Drawing.Bitmap(1, 1), g = Drawing.Graphics.FromImage(Canvas), Shown As Drawing.Bitmap = Reader.GetPageBitmap(1, g, 0, 36)
+                Assert.True(Shown.GetPixel(Shown.Width \ 2, Shown.Height \ 2).R < 20)
+            End Using
+            Reader.ClosePDF()
+        Finally
+            Main.MonochromeThreshold = 0
+            Undo()
+        End Try
+    End Sub
+
     ' A job that cannot print is reported ERROR and counted; the controller hears the cause.
     <Fact>
     Public Sub FailingJobIsReported()
@@ -369,7 +421,13 @@ Public Class PrintJobTests
             Assert.Equal(1, Local.ErrorCount)
             Dim Report = Messages.Single(Function(m) m.StartsWith("joberror"))
             Assert.Matches("failed on CloudPDF\.\r\n.+", Report)
+            ' With Log Errors to Disk File the error is in the error log as well.
+            Main.LogErrorsToDisk = True
+            Submit(Local, Broken, "application/pdf")
+            Main.ProcessPrinters()
+            Assert.Matches(";CloudPrintService;.*Exception", File.ReadAllText(Main.FileDirectory & "Log Files/error-" & Now.ToString("yyyyMM") & ".log"))
         Finally
+            Main.LogErrorsToDisk = False
             Undo()
         End Try
     End Sub

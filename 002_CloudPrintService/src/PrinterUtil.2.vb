@@ -47,6 +47,8 @@ Partial Public Class PrinterUtil
             processing.mDrawPageBoundary = DrawPageBoundary
             processing.mImageAttr = New ImageAttributes
             processing.mImageAttr.SetColorMatrix(processing.GrayScaleMatrix)
+            ' MonochromeThreshold (1-10) turns the gray into black and white at that tenth.
+            If MonochromeThreshold > 0 Then processing.mImageAttr.SetThreshold(MonochromeThreshold / 10)
             If Tracing Then MyTrace(TraceLevel.Info, "pages=" & Job.PageCount.ToString & ";printarea=" & processing.mPrintArea.ToString, 0)
 
             processing.mPrintPDFDocument = New PrintDocument

@@ -16,8 +16,9 @@ Imports System.Threading
 ''' trace files the same way and talk to the same web services. Each program keeps the rest of the
 ''' module in its own Partial Module Util. Members here use only what both Main modules declare
 ''' (_s, LicenseCode, SystemRegistryKey, WebServicesUrl1/2, UserAgent, UpdateSeq, ErrorReporting,
-''' DisableErrorReporting, StartUpTime, LastErrorReportTime); the controller also compiles the
-''' service's PrinterInteropt.vb, hence Win32ErrorText and GetWindowsPrinterDevMode here.
+''' DisableErrorReporting, StartUpTime, LastErrorReportTime, FileDirectory, LogErrorsToDisk,
+''' LogHeader, LogDelimiter); the controller also compiles the service's PrinterInteropt.vb, hence
+''' Win32ErrorText and GetWindowsPrinterDevMode here.
 ''' </summary>
 Partial Module Util
 
@@ -44,6 +45,7 @@ Partial Module Util
     ''' Level is within TraceFlag.Level. Depth names a caller further up the stack.
     ''' </summary>
     Public Sub MyTrace(Optional ByVal Level As TraceLevel = TraceLevel.Info, Optional ByVal Message As String = "", Optional ByVal Depth As Integer = 0)
+        If Level = TraceLevel.Error AndAlso LogErrorsToDisk Then LogErrorToDisk(Message)
         If Level = TraceLevel.Off OrElse Level > TraceFlag.Level Then Exit Sub
         Try
             Dim Method As Reflection.MethodBase = New StackTrace(1 + Depth).GetFrame(0).GetMethod
@@ -57,6 +59,22 @@ Partial Module Util
                 Trace.WriteLine(Line)
                 Trace.Flush()
             End SyncLock
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' With "Log Errors to Disk File" set, each error also goes to error-yyyyMM.log in
+    ''' &lt;FileDirectory&gt;Log Files, delimited and headed as the job logs there.
+    ''' </summary>
+    Private Sub LogErrorToDisk(ByVal Message As String)
+        Try
+            Dim Folder As String = FileDirectory & "Log Files\"
+            Directory.CreateDirectory(Folder)
+            Dim LogFile As String = Folder & "error-" & Now.ToString("yyyyMM") & ".log"
+            Dim Line As String = ""
+            If LogHeader AndAlso Not File.Exists(LogFile) Then Line = String.Join(LogDelimiter, {"date", "time", "program", "message"}) & vbCrLf
+            File.AppendAllText(LogFile, Line & String.Join(LogDelimiter, {Now.ToString("yyyy-MM-dd"), Now.ToString("HH:mm:ss"), AssemblyName(), Message}) & vbCrLf)
         Catch ex As Exception
         End Try
     End Sub

@@ -194,6 +194,7 @@ Namespace GoogleCloudPrint
                         Continue For
                     End If
                     Status = "Printing"
+                    SendStatus("printer" & CmdSep & Name & CurrentStatus, 0)
                     Try
                         If Held Then
                             HoldJob(job)
