@@ -116,6 +116,9 @@ Public Class ProjectInstaller
     Inherits Installer
 
     Public Sub New()
+        ' installutil runs without this program's binding redirects, so the reader of the forms'
+        ' resources is the one beside the program, whatever version they name.
+        AddHandler AppDomain.CurrentDomain.AssemblyResolve, Function(s, e) If(e.Name.StartsWith("System.Resources.Extensions,"), Reflection.Assembly.LoadFrom(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ProjectInstaller).Assembly.Location), "System.Resources.Extensions.dll")), Nothing)
         Dim process As New ServiceProcessInstaller With {.Account = ServiceAccount.LocalSystem}
         Dim service As New ServiceInstaller With {.ServiceName = ServiceMain.MyServiceName, .DisplayName = ServiceMain.MyServiceName, .StartType = ServiceStartMode.Automatic}
         Installers.Add(process)
