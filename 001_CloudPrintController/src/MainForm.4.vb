@@ -20,6 +20,10 @@ Partial Public Class MainForm
     '''<summary> Called by Login menu entry or MainForm Display </summary>
     Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
+        ' Mono raises Load again whenever the window has been re-created (a ShowInTaskbar change);
+        ' Windows raises it once.
+        Static Loaded As Boolean : If Loaded Then Exit Sub Else Loaded = True
+
         If Tracing Then MyTrace(TraceLevel.Info, "startmin=" & StartMinimized.ToString & ";restart=" & Restart.ToString & ";visible=" & Visible.ToString & ";state=" & WindowState.ToString())
 
         LocateScreen("MainWindow", Me)
