@@ -194,6 +194,10 @@ Partial Public Class MainForm
 
         If Tracing Then MyTrace(TraceLevel.Info, "visible=" & Visible.ToString & ";state=" & WindowState.ToString())
 
+        ' After a hidden start Mono has lost the window Load re-created and calls the form visible;
+        ' hidden again with a handle, it is as Windows leaves it (with no VisibleChanged raised).
+        If Not IsHandleCreated Then Me.Visible = False : CreateHandle() : Exit Sub
+
         If FormLoad Then
             SetStatusMessage(StatusMessageType.Processing, "Loading Configuration...")
         Else
