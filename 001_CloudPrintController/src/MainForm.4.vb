@@ -564,9 +564,11 @@ Partial Public Class MainForm
         If Tracing Then MyTrace(TraceLevel.Info, e.Button.ToString & ";visible=" & Visible.ToString & ";state=" & WindowState.ToString())
         ' A left click restores the form from the tray. ShowInTaskbar and Visible are set before
         ' WindowState so the restored window appears normally.
+        ' Visible goes first: Mono shows a hidden window that ShowInTaskbar re-creates at once,
+        ' raising no VisibleChanged (the list reload).
         If e.Button = Windows.Forms.MouseButtons.Left Then
-            ShowInTaskbar = True
             Me.Visible = True
+            ShowInTaskbar = True
             WindowState = FormWindowState.Normal
             Me.Show()
             Me.Activate()

@@ -446,8 +446,9 @@ Partial Public Class MainForm
     Private Sub ContextMenuOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ContextMenuOpen.Click
         If PrinterLoadInProgress Then Exit Sub
         If Util.Tracing Then Util.MyTrace(TraceLevel.Info, "", 0)
-        ShowInTaskbar = True
+        ' Visible first: see TrayIcon_MouseClick.
         Me.Visible = True
+        ShowInTaskbar = True
         Me.WindowState = FormWindowState.Normal
         Me.Focus()
     End Sub
