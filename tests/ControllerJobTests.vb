@@ -167,4 +167,19 @@ Public Class ControllerJobTests
         End Try
     End Sub
 
+    ' Closing the window takes its tray icon and menu with it, so none is left to the finalizer at
+    ' exit.
+    <Fact>
+    Public Sub ClosingTheWindowRemovesItsTrayIcon()
+        Assert.True(RunInController(AddressOf DisposeWindow))
+    End Sub
+
+    Private Shared Sub DisposeWindow()
+        Dim Form As New MainForm
+        Dim Removed As Boolean
+        AddHandler Form.TrayIcon.Disposed, Sub() Removed = True
+        Form.Dispose()
+        AppDomain.CurrentDomain.SetData("Result", Removed And Form.TrayContextMenu.IsDisposed)
+    End Sub
+
 End Class

@@ -193,6 +193,9 @@ Partial Public Class MainForm
     ''' </summary>
     Public Sub New()
         InitializeComponent()
+        ' Mono's NotifyIcon(IContainer) and ContextMenuStrip(IContainer) do not join the container
+        ' (Windows' do), so they would outlive the form and be finalized, failing, at exit.
+        components.Add(TrayIcon) : components.Add(TrayContextMenu) : components.Add(CreatePrinterContextMenu) : components.Add(PrinterContextMenu)
     End Sub
 
     'Form overrides dispose to clean up the component list.
