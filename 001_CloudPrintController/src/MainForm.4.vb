@@ -20,6 +20,10 @@ Partial Public Class MainForm
     '''<summary> Called by Login menu entry or MainForm Display </summary>
     Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
+        ' Mono raises Load again whenever the window has been re-created (a ShowInTaskbar change);
+        ' Windows raises it once.
+        Static Loaded As Boolean : If Loaded Then Exit Sub Else Loaded = True
+
         If Tracing Then MyTrace(TraceLevel.Info, "startmin=" & StartMinimized.ToString & ";restart=" & Restart.ToString & ";visible=" & Visible.ToString & ";state=" & WindowState.ToString())
 
         LocateScreen("MainWindow", Me)
@@ -189,6 +193,10 @@ Partial Public Class MainForm
     Private Sub MainFormVisibleChanged()
 
         If Tracing Then MyTrace(TraceLevel.Info, "visible=" & Visible.ToString & ";state=" & WindowState.ToString())
+
+        ' After a hidden start Mono has lost the window Load re-created and calls the form visible;
+        ' hidden again with a handle, it is as Windows leaves it (with no VisibleChanged raised).
+        If Not IsHandleCreated Then Me.Visible = False : CreateHandle() : Exit Sub
 
         If FormLoad Then
             SetStatusMessage(StatusMessageType.Processing, "Loading Configuration...")
@@ -556,9 +564,11 @@ Partial Public Class MainForm
         If Tracing Then MyTrace(TraceLevel.Info, e.Button.ToString & ";visible=" & Visible.ToString & ";state=" & WindowState.ToString())
         ' A left click restores the form from the tray. ShowInTaskbar and Visible are set before
         ' WindowState so the restored window appears normally.
+        ' Visible goes first: Mono shows a hidden window that ShowInTaskbar re-creates at once,
+        ' raising no VisibleChanged (the list reload).
         If e.Button = Windows.Forms.MouseButtons.Left Then
-            ShowInTaskbar = True
             Me.Visible = True
+            ShowInTaskbar = True
             WindowState = FormWindowState.Normal
             Me.Show()
             Me.Activate()
