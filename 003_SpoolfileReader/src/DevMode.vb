@@ -700,7 +700,7 @@ Public Class DevMode
 
             '78     A5 Rotated  210 x 148 mm
             Case DM_PAPERSIZE.A5_ROTATED
-                Return New PaperProperties("ISOA5Rotated ", 210 / 1000.0 * 1000000, 148 / 1000.0 * 1000000, PaperSize)
+                Return New PaperProperties("ISOA5Rotated", 210 / 1000.0 * 1000000, 148 / 1000.0 * 1000000, PaperSize)
 
             '70     A6  105 x 148 mm
             Case DM_PAPERSIZE.A6
@@ -765,7 +765,7 @@ Public Class DevMode
 
             '21     #11 Envelope    41/2 x 103/8 in 
             Case DM_PAPERSIZE.Envelope__11
-                Return New PaperProperties("NorthAmericaNumber11Envelope ", 114399, 10.375 * 25400, PaperSize)
+                Return New PaperProperties("NorthAmericaNumber11Envelope", 4.5 * 25400, 10.375 * 25400, PaperSize)
 
             '22     #12 Envelope    43/4 x 11 in 
             Case DM_PAPERSIZE.Envelope__12
@@ -937,7 +937,7 @@ Public Class DevMode
 
             '106    PRC 16K Rotated
             Case DM_PAPERSIZE.PRC_16K_ROTATED
-                Return New PaperProperties("PRC16KRotated ", 215 / 1000.0 * 1000000, 146 / 1000.0 * 1000000, PaperSize)
+                Return New PaperProperties("PRC16KRotated", 215 / 1000.0 * 1000000, 146 / 1000.0 * 1000000, PaperSize)
 
             '94     PRC 32K 97 x 151 mm
             Case DM_PAPERSIZE.PRC_32K
@@ -945,7 +945,7 @@ Public Class DevMode
 
             '107    PRC 32K Rotated    
             Case DM_PAPERSIZE.PRC_32K_ROTATED
-                Return New PaperProperties("PRC32KRotated ", 151 / 1000.0 * 1000000, 97 / 1000.0 * 1000000, PaperSize)
+                Return New PaperProperties("PRC32KRotated", 151 / 1000.0 * 1000000, 97 / 1000.0 * 1000000, PaperSize)
 
             '95     PRC 32K(Big) 97 x 151 mm
             Case DM_PAPERSIZE.PRC_32K_BIG

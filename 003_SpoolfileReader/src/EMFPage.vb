@@ -40,7 +40,7 @@ Public Class EMFPage
     End Sub
 
     Public Sub SaveEMFHandleToFile(ByVal Handle As IntPtr, ByVal FileName As String)
-        CopyEnhMetaFile(Handle, FileName)
+        DeleteEnhMetaFile(CopyEnhMetaFile(Handle, FileName))
     End Sub
 
     ''' <summary>
@@ -85,6 +85,7 @@ Public Class EMFPage
         Acanvas.PixelOffsetMode = PixelOffsetMode.HighQuality
 
         Acanvas.DrawImage(_MetaFile, 0, 0, _MetaFile.Width, _MetaFile.Height)
+        Acanvas.Dispose()
         Return bm
     End Function
 

@@ -2,6 +2,7 @@ Option Compare Text
 Option Explicit On
 
 Imports System.IO
+Imports System.Linq
 Imports System.Text
 Imports System.Runtime.InteropServices
 Imports SpoolfileReader.Util
@@ -709,7 +710,7 @@ Public Class EMFSpoolfileReader
         Try
             Return Int32.Parse(_JobInfoStrings(7))
         Catch ex As Exception
-            MyTrace(TraceLevel.Error, ex.ToString & vbCrLf & "_jobinfostrings(7)=" & _JobInfoStrings(7))
+            MyTrace(TraceLevel.Error, ex.ToString & vbCrLf & "_jobinfostrings(7)=" & _JobInfoStrings.ElementAtOrDefault(7))
             Return 0
         End Try
 
@@ -720,7 +721,7 @@ Public Class EMFSpoolfileReader
         Try
             Return Int32.Parse(_JobInfoStrings(Index))
         Catch ex As Exception
-            MyTrace(TraceLevel.Error, ex.ToString & vbCrLf & "_jobinfostrings(" & Index.ToString & ")=" & _JobInfoStrings(Index))
+            MyTrace(TraceLevel.Error, ex.ToString & vbCrLf & "_jobinfostrings(" & Index.ToString & ")=" & _JobInfoStrings.ElementAtOrDefault(Index))
             Return PageOrderFlags.NORMAL_PRINT
         End Try
 
@@ -731,7 +732,7 @@ Public Class EMFSpoolfileReader
         Try
             Return Int32.Parse(_JobInfoStrings(Index))
         Catch ex As Exception
-            MyTrace(TraceLevel.Error, ex.ToString & vbCrLf & "_jobinfostrings(" & Index.ToString & ")=" & _JobInfoStrings(Index))
+            MyTrace(TraceLevel.Error, ex.ToString & vbCrLf & "_jobinfostrings(" & Index.ToString & ")=" & _JobInfoStrings.ElementAtOrDefault(Index))
             Return BorderFlags.BORDER_PRINT
         End Try
 
@@ -742,7 +743,7 @@ Public Class EMFSpoolfileReader
         Try
             Return Int32.Parse(_JobInfoStrings(Index))
         Catch ex As Exception
-            MyTrace(TraceLevel.Error, ex.ToString & vbCrLf & "_jobinfostrings(" & Index.ToString & ")=" & _JobInfoStrings(Index))
+            MyTrace(TraceLevel.Error, ex.ToString & vbCrLf & "_jobinfostrings(" & Index.ToString & ")=" & _JobInfoStrings.ElementAtOrDefault(Index))
             Return NupDirection.Unknown
         End Try
 
@@ -753,7 +754,7 @@ Public Class EMFSpoolfileReader
         Try
             Return Int32.Parse(_JobInfoStrings(Index))
         Catch ex As Exception
-            MyTrace(TraceLevel.Error, ex.ToString & vbCrLf & "_jobinfostrings(" & Index.ToString & ")=" & _JobInfoStrings(Index))
+            MyTrace(TraceLevel.Error, ex.ToString & vbCrLf & "_jobinfostrings(" & Index.ToString & ")=" & _JobInfoStrings.ElementAtOrDefault(Index))
             Return BookletFlags.BOOKLET_EDGE_LEFT
         End Try
 
@@ -764,7 +765,7 @@ Public Class EMFSpoolfileReader
         Try
             Return Int32.Parse(_JobInfoStrings(Index))
         Catch ex As Exception
-            MyTrace(TraceLevel.Error, ex.ToString & vbCrLf & "_jobinfostrings(" & Index.ToString & ")=" & _JobInfoStrings(Index))
+            MyTrace(TraceLevel.Error, ex.ToString & vbCrLf & "_jobinfostrings(" & Index.ToString & ")=" & _JobInfoStrings.ElementAtOrDefault(Index))
             Return 0
         End Try
 
@@ -775,7 +776,7 @@ Public Class EMFSpoolfileReader
         Try
             Return Int32.Parse(_JobInfoStrings(Index))
         Catch ex As Exception
-            MyTrace(TraceLevel.Error, ex.ToString & vbCrLf & "_jobinfostrings(" & Index.ToString & ")=" & _JobInfoStrings(Index))
+            MyTrace(TraceLevel.Error, ex.ToString & vbCrLf & "_jobinfostrings(" & Index.ToString & ")=" & _JobInfoStrings.ElementAtOrDefault(Index))
             Return 0
         End Try
 
