@@ -100,6 +100,13 @@ Public Class ServiceTests
                     Assert.Equal({"printer", "CloudPDF", "Idle"}, Receive(Listener, "printer").Take(3))
                     Dim State As String = File.ReadAllText(Path.Combine(Cloud.Data, "state.json"))
                     Assert.Contains("""CloudPDF""", State)
+                    ' A status message with too few fields or a zoom that is no number is dropped;
+                    ' the service still answers the next one.
+                    For Each Message In {"printer", String.Join(ChrW(7), "submit", "id", "title", "file.pdf", "pdf", "", "1", "", "x", "", "False"), "printerlist"}
+                        Dim Bytes As Byte() = System.Text.Encoding.UTF8.GetBytes(Message)
+                        Listener.Send(Bytes, Bytes.Length, New IPEndPoint(IPAddress.Loopback, Port + 1))
+                    Next
+                    Receive(Listener, "printerlistend")
                     ' Paused, the service polls no more; continued, it processes the printers again.
                     Process.Start("kill", "-USR1 " & Pid).WaitForExit()
                     Thread.Sleep(1000)

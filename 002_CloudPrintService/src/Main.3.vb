@@ -404,39 +404,45 @@ Partial Module Main
         If Tracing() Then MyTrace(TraceLevel.Info, "(" & returnMessage.Length.ToString & ")=" & returnMessage, 0)
 
         If StartUpCompleted Then
-            Dim parts() As String = returnMessage.Split(CmdSep)
-            Dim verb As String = parts(0).ToLower
+            Try
+                Dim parts() As String = returnMessage.Split(CmdSep)
+                Dim verb As String = parts(0).ToLower
 
-            If verb = "printer" Then
-                UpdatePrinter(parts(1), parts(2))
-            ElseIf verb = "submit" Then
-                JP = New JobParms(parts(1), parts(3))
-                JP.JobTitle = parts(2)
-                JP.DocType = parts(4)
-                JP.Tags = parts(5)
-                JP.Copies = parts(6)
-                If parts(7).ToLower = "landscape" Then JP.Orientation = PageOrientation.Landscape
-                JP.Zoom = Integer.Parse(parts(8))
-                JP.PaperName = parts(9)
-                JP.DeleteFile = CBool(parts(10))
-                SubmitJob(JP)
-            ElseIf verb = "printerlist" Then
-                PrinterList()
-            ElseIf verb = "printerjoblist" Then
-                JobList(parts(1))
-            ElseIf verb = "printersharelist" Then
-                ShareList(parts(1))
-            ElseIf verb = "job" Then
-                JobCommand(parts(1), parts(2), parts(3))
-            ElseIf verb = "addshare" Then
-                SharePrinter(parts(1), parts(2), parts(3))
-            ElseIf verb = "deleteshare" Then
-                DeletePrinterShare(parts(1), parts(2))
-            ElseIf verb = "poll" Then
-                EWH.Set()
-            ElseIf verb = "testerror" Then
-                ReportErrorNoWait("Test Service Error")
-            End If
+                If verb = "printer" Then
+                    UpdatePrinter(parts(1), parts(2))
+                ElseIf verb = "submit" Then
+                    JP = New JobParms(parts(1), parts(3))
+                    JP.JobTitle = parts(2)
+                    JP.DocType = parts(4)
+                    JP.Tags = parts(5)
+                    JP.Copies = parts(6)
+                    If parts(7).ToLower = "landscape" Then JP.Orientation = PageOrientation.Landscape
+                    JP.Zoom = Integer.Parse(parts(8))
+                    JP.PaperName = parts(9)
+                    JP.DeleteFile = CBool(parts(10))
+                    SubmitJob(JP)
+                ElseIf verb = "printerlist" Then
+                    PrinterList()
+                ElseIf verb = "printerjoblist" Then
+                    JobList(parts(1))
+                ElseIf verb = "printersharelist" Then
+                    ShareList(parts(1))
+                ElseIf verb = "job" Then
+                    JobCommand(parts(1), parts(2), parts(3))
+                ElseIf verb = "addshare" Then
+                    SharePrinter(parts(1), parts(2), parts(3))
+                ElseIf verb = "deleteshare" Then
+                    DeletePrinterShare(parts(1), parts(2))
+                ElseIf verb = "poll" Then
+                    EWH.Set()
+                ElseIf verb = "testerror" Then
+                    ReportErrorNoWait("Test Service Error")
+                End If
+            Catch ex As Exception
+                ' A message with missing or malformed fields is dropped; the receive below is
+                ' armed again for the next one.
+                MyTrace(TraceLevel.Error, ex.ToString, 0)
+            End Try
         End If
 
         UDPListener.BeginReceive(New AsyncCallback(AddressOf UDPReceiveCallBack), Nothing)
@@ -462,22 +468,26 @@ Partial Module Main
                     ElseIf vCommand = "held" Then
                         If printer.Held Then
                             printer.Held = False
-                            If Not printer.PrintProcessRunning Then
-                                printer.PrintProcessRunning = True
-                                If Tracing() Then MyTrace(TraceLevel.Verbose, "queueing held printer thread: " & printer.Name, 0)
-                                ThreadPool.QueueUserWorkItem(New WaitCallback(AddressOf printer.ProcessJobs))
-                                If Tracing() Then ReportThreads()
-                            End If
+                            SyncLock printer
+                                If Not printer.PrintProcessRunning Then
+                                    printer.PrintProcessRunning = True
+                                    If Tracing() Then MyTrace(TraceLevel.Verbose, "queueing held printer thread: " & printer.Name, 0)
+                                    ThreadPool.QueueUserWorkItem(New WaitCallback(AddressOf printer.ProcessJobs))
+                                    If Tracing() Then ReportThreads()
+                                End If
+                            End SyncLock
                         Else
                             printer.Held = True
                         End If
                     ElseIf vCommand = "printheld" Then
-                        If Not printer.PrintProcessRunning Then
-                            printer.PrintProcessRunning = True
-                            If Tracing() Then MyTrace(TraceLevel.Verbose, "queueing held printer thread: " & printer.Name, 0)
-                            ThreadPool.QueueUserWorkItem(New WaitCallback(AddressOf printer.ProcessHeldJobs))
-                            If Tracing() Then ReportThreads()
-                        End If
+                        SyncLock printer
+                            If Not printer.PrintProcessRunning Then
+                                printer.PrintProcessRunning = True
+                                If Tracing() Then MyTrace(TraceLevel.Verbose, "queueing held printer thread: " & printer.Name, 0)
+                                ThreadPool.QueueUserWorkItem(New WaitCallback(AddressOf printer.ProcessHeldJobs))
+                                If Tracing() Then ReportThreads()
+                            End If
+                        End SyncLock
                     ElseIf vCommand = "cancel" Then
                         printer.CancelJob = True
                     ElseIf vCommand = "status" Then
