@@ -176,6 +176,20 @@ Public Class SubmitJobTests
             Main.PrintJobQueue.Enqueue(Queued & "behind.pdf")
             Main.ProcessJobQueue()
             Assert.NotNull(CloudJob("behind.pdf"))
+            ' A file with no printer id beside it fails under its own name.
+            Directory.CreateDirectory(Cloud.Data & "/stray/")
+            File.WriteAllText(Cloud.Data & "/stray/stray.pdf", "x")
+            Dim From As IPEndPoint = Nothing
+            While Controller.Available > 0
+                Controller.Receive(From)
+            End While
+            Main.PrintJobQueue.Enqueue(Cloud.Data & "/stray/stray.pdf")
+            Main.ProcessJobQueue()
+            Dim Reported As String
+            Do
+                Reported = Text.Encoding.UTF8.GetString(Controller.Receive(From))
+            Loop Until Reported.StartsWith("joberror")
+            Assert.Contains("Submit of job 'stray.pdf' failed", Reported)
         Finally
             For Each Watcher As FileSystemWatcher In Main.DirectoryMonitors
                 Watcher.Dispose()

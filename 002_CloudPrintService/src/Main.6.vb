@@ -163,17 +163,22 @@ Partial Module Main
         ' Any path containing ".spl." is skipped, even when the match is in a folder name.
         If e.FullPath.Contains(".spl.") Then Return '.spl files to be ignored 
 
-        If PrintJobQueue.Contains(e.FullPath) = False Then
-            If Tracing Then MyTrace(TraceLevel.Info, "  queueing: " & e.FullPath, 0)
+        ' Events come on several pool threads: the check, the enqueue and the flag are taken
+        ' under the queue's lock, and the flag is set before the worker is queued.
+        SyncLock PrintJobQueue.SyncRoot
+            If PrintJobQueue.Contains(e.FullPath) = False Then
+                If Tracing Then MyTrace(TraceLevel.Info, "  queueing: " & e.FullPath, 0)
 
-            PrintJobQueue.Enqueue(e.FullPath)
-            ' Only one worker drains the queue at a time. The Contains check above drops the
-            ' repeated Changed events a single write can raise.
-            If ProcessingJobQueue = False Then
-                System.Threading.ThreadPool.QueueUserWorkItem(AddressOf ProcessJobQueue)
-                If Tracing Then ReportThreads()
+                PrintJobQueue.Enqueue(e.FullPath)
+                ' Only one worker drains the queue at a time. The Contains check above drops the
+                ' repeated Changed events a single write can raise.
+                If ProcessingJobQueue = False Then
+                    ProcessingJobQueue = True
+                    System.Threading.ThreadPool.QueueUserWorkItem(AddressOf ProcessJobQueue)
+                    If Tracing Then ReportThreads()
+                End If
             End If
-        End If
+        End SyncLock
 
     End Sub
 
@@ -211,6 +216,7 @@ Partial Module Main
             End Try
 
             MessageFrom = CStr(PrintJobQueue.Dequeue)
+            PJ = Nothing
 
             Try
                 Dim PrinterId As String
@@ -236,9 +242,8 @@ Partial Module Main
 
             Catch ex As Exception
                 MyTrace(TraceLevel.Error, ex.ToString, 0)
-                ' This placeholder lets the message be built when no job has been created.
-                If PJ Is Nothing Then PJ = New JobParms("", "")
-                ErrorMsg = String.Format("Submit of job '{0}' failed." & vbCrLf & "{1}", PJ.JobTitle, ExDesc(ex, False, False, False))
+                ' When no job has been created for this file, the message names the file.
+                ErrorMsg = String.Format("Submit of job '{0}' failed." & vbCrLf & "{1}", If(PJ Is Nothing, Path.GetFileName(MessageFrom), PJ.JobTitle), ExDesc(ex, False, False, False))
                 WriteEventLog(ErrorMsg, EventLogEntryType.Warning)
                 SendStatus("joberror" & CmdSep & ErrorMsg, 0)
 
@@ -489,7 +494,13 @@ Partial Module Main
                 ' ago is kept. With 0, anything created before today is deleted.
                 If DateDiff(DateInterval.Day, FileInfo.CreationTime, Now) > ArchiveDays Then
                     If Tracing Then MyTrace(TraceLevel.Verbose, File, 0)
-                    My.Computer.FileSystem.DeleteFile(File)
+                    ' A file that cannot be deleted (locked or read-only) is only traced, and the
+                    ' rest are still tried.
+                    Try
+                        My.Computer.FileSystem.DeleteFile(File)
+                    Catch ex As Exception
+                        If Tracing Then MyTrace(TraceLevel.Info, ex.ToString, 0)
+                    End Try
                 End If
             Next
         Next

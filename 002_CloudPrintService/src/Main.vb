@@ -76,7 +76,7 @@ Partial Module Main
     Public UdpMessageDelay As Integer
     Public JobListMax As Integer
     Public MonochromeThreshold As Integer
-    Public PrintJobQueue As New Queue()
+    Public PrintJobQueue As Queue = Queue.Synchronized(New Queue())
     Public PrintingLowPriority As Boolean
     Public SubmitLowPriority As Boolean
     Public UseVendorTicketItems As Boolean
@@ -241,7 +241,7 @@ Partial Module Main
                                 End If
                             End If
                         End If
-                    ' Sleep never moves to another state here. It repeats until ProgramState is
+                    ' Paused never moves to another state here. It repeats until ProgramState is
                     ' changed from outside this loop, and each pass clears AlarmActive.
                     Case ProgramStates.Paused
                         If Tracing Then MyTrace(TraceLevel.Verbose, "sleeping...")
