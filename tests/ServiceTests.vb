@@ -270,7 +270,24 @@ Public Class ServiceTests
             Assert.Equal("application/pdf", Cdd.supported_content_type(0).content_type)
             Assert.Contains(Cdd.GetMediaTypesCollection, Function(m) m.is_default)
             Assert.Equal(Main.CmdSep & "Idle" & Main.CmdSep & "0" & Main.CmdSep & "0" & Main.CmdSep & "0", Pdf.CurrentStatus)
+            ' Duplex options with no default and no NO_DUPLEX: the first one becomes the default.
+            Dim Section As New DeviceDescription.PrinterDescriptionSection
+            Section.AddDuplex(DeviceDescription.DuplexOption.DuplexType.LONG_EDGE)
+            Section.AddDuplex(DeviceDescription.DuplexOption.DuplexType.SHORT_EDGE)
+            Section.FixCapabilitiesDefaults()
+            Assert.True(Section.duplex.option(0).is_default)
+
+            ' A forced paper size (raw kind 1, Letter) gives the print ticket the printer's Letter
+            ' size in 1/96 inch.
+            Dim Forced As New Job With {.TicketPath = Path.GetTempFileName}
+            File.WriteAllText(Forced.TicketPath, Newtonsoft.Json.JsonConvert.SerializeObject(New DeviceDescription.CloudJobTicket))
+            Main.ForcePaperSize = 1
+            GetType(Job).GetMethod("CreatePrinterSettingsV2", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Forced, {Pdf})
+            File.Delete(Forced.TicketPath)
+            Assert.Equal(816.0, Forced.JobTicket.PageMediaSize.Width.Value)
+            Assert.Equal(1056.0, Forced.JobTicket.PageMediaSize.Height.Value)
         Finally
+            Main.ForcePaperSize = 0
             Registry.CurrentUser.DeleteSubKeyTree("Software\CloudPrintTests")
         End Try
     End Sub

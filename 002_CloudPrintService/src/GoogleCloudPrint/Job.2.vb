@@ -123,8 +123,9 @@ Namespace GoogleCloudPrint
                     Dim w_1_96_inch As Integer = MicronsToInches(CloudTicket.print.GetMediaSize.width_microns) * 96
                     Dim h_1_96_inch As Integer = MicronsToInches(CloudTicket.print.GetMediaSize.height_microns) * 96
                     ' A ForcePaperSize of zero means the ticket's own width and height are used.
-                    ' Any other value replaces them, and the same number is used both as the
-                    ' PaperSize RawKind and, cast, as a PageMediaSizeName.
+                    ' Any other value replaces them: it is the PaperSize RawKind, and the print
+                    ' ticket gets the size of the printer's paper of that kind (the raw kinds are
+                    ' numbered unlike PageMediaSizeName).
                     If Main.ForcePaperSize = 0 Then
 
                         PrinterSettings.DefaultPageSettings.PaperSize = New Printing.PaperSize(pname, w_1_100_inch, h_1_100_inch)
@@ -134,7 +135,9 @@ Namespace GoogleCloudPrint
                         If Tracing Then MyTrace(TraceLevel.Info, "         forcepapersize=" & Main.ForcePaperSize.ToString, 0)
                         PrinterSettings.DefaultPageSettings.PaperSize = New Drawing.Printing.PaperSize
                         PrinterSettings.DefaultPageSettings.PaperSize.RawKind = Main.ForcePaperSize
-                        JobTicket.PageMediaSize = New System.Printing.PageMediaSize(CType(Main.ForcePaperSize, System.Printing.PageMediaSizeName))
+                        For Each ps As Drawing.Printing.PaperSize In PrinterSettings.PaperSizes
+                            If ps.RawKind = Main.ForcePaperSize Then JobTicket.PageMediaSize = New System.Printing.PageMediaSize(ps.Width * 96 / 100, ps.Height * 96 / 100)
+                        Next
                     End If
 
                     If Tracing Then MyTrace(TraceLevel.Info, "      cticket.pageorder=" & CloudTicket.print.GetReverse.ToString, 0)
@@ -145,15 +148,15 @@ Namespace GoogleCloudPrint
                     End If
 
                     If Tracing Then MyTrace(TraceLevel.Info, "cticket.pageresolutionX=" & CloudTicket.print.GetDpiHorizontal.ToString & ";Y=" & CloudTicket.print.GetDpiVertical.ToString, 0)
-                    ' Only the horizontal DPI is compared with the maximum, and a cap sets both
-                    ' axes. With a maximum of 600, a 1200x600 request becomes 600x600, but a
-                    ' 600x1200 request is kept as 600x1200.
+                    ' A horizontal DPI above the maximum sets both axes to it; otherwise only the
+                    ' vertical DPI is capped. With a maximum of 600, a 1200x600 request becomes
+                    ' 600x600, and a 300x1200 request 300x600.
                     If Main.MaxResolution < CloudTicket.print.GetDpiHorizontal Then
                         PageResolutionX = Main.MaxResolution
                         PageResolutionY = Main.MaxResolution
                     Else
                         PageResolutionX = CloudTicket.print.GetDpiHorizontal
-                        PageResolutionY = CloudTicket.print.GetDpiVertical
+                        PageResolutionY = Math.Min(CloudTicket.print.GetDpiVertical, Main.MaxResolution)
                     End If
 
                     If Tracing Then MyTrace(TraceLevel.Info, "    cticket.outputcolor=" & CloudTicket.print.GetColor.type & " id=" & CloudTicket.print.GetColor.vendor_id, 0)
@@ -360,7 +363,7 @@ Namespace GoogleCloudPrint
                         If Tracing Then MyTrace(TraceLevel.Info, "  papersource=" & PrinterSettings.DefaultPageSettings.PaperSource.ToString, 0)
                     Catch ex As Exception
                         If Tracing Then MyTrace(TraceLevel.Warning, ex.ToString & vbCrLf & "default to autofeed", 0)
-                        PrinterSettings.DefaultPageSettings.PaperSource.RawKind = &H7
+                        PrinterSettings.DefaultPageSettings.PaperSource = New Printing.PaperSource With {.RawKind = &H7}
                     End Try
                     If Tracing Then MyTrace(TraceLevel.Info, "printablearea=" & PrinterSettings.DefaultPageSettings.PrintableArea.ToString, 0)
                     If Tracing Then MyTrace(TraceLevel.Info, " psresolution=" & PrinterSettings.DefaultPageSettings.PrinterResolution.ToString, 0)

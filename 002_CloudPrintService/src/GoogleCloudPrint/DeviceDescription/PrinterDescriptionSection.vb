@@ -249,9 +249,10 @@ Public Class PrinterDescriptionSection
                 If dx.is_default Then hasdef = True
                 If dx.type = DuplexOption.DuplexType.NO_DUPLEX.ToString Then nodupx = dx
             Next
-            ' With no default set, NO_DUPLEX becomes the default. This relies on a NO_DUPLEX
-            ' option being in the list, otherwise nodupx is still Nothing.
-            If Not hasdef Then nodupx.is_default = True
+            ' With no default set, NO_DUPLEX becomes the default, or the first option when the
+            ' list has no NO_DUPLEX.
+            If Not hasdef AndAlso Not nodupx Is Nothing Then nodupx.is_default = True
+            If Not hasdef AndAlso nodupx Is Nothing Then duplex.option.First().is_default = True
         End If
     End Sub
     ''' <summary>
