@@ -137,6 +137,31 @@ Public Class ServiceGcpTests
         End Try
     End Sub
 
+    ' A ClientLogin request whose proxy is enabled after New goes through that proxy.
+    <Fact>
+    Public Sub ClientLoginUsesTheProxySetAfterNew()
+        Dim Proxy As New TcpListener(IPAddress.Loopback, 0)
+        Proxy.Start()
+        Try
+            Dim Asked = Proxy.AcceptTcpClientAsync()
+            Dim Request As New Login.ClientLoginRequest With {.Email = "user@example.com", .Password = "secret", .Source = "test"}
+            Request.UseProxy = True
+            Request.HttpsProxy = "http://127.0.0.1:" & CType(Proxy.LocalEndpoint, IPEndPoint).Port.ToString
+            Dim Worker As New Thread(Sub()
+                                         Try
+                                             Request.Login()
+                                         Catch ex As Exception
+                                         End Try
+                                     End Sub)
+            Worker.Start()
+            Assert.True(Asked.Wait(10000), "proxy not asked")
+            Asked.Result.Close()
+            Worker.Join()
+        Finally
+            Proxy.Stop()
+        End Try
+    End Sub
+
     ' The enabled CUPS queue is registered once under this proxy with its CDD; the next pass
     ' matches it by id. A job submitted to it is announced over XMPP to the robot and is the job
     ' the printer then fetches and downloads.

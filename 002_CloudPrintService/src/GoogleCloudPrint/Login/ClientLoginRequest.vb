@@ -22,10 +22,6 @@ Public Class ClientLoginRequest
     ' Set URL
     Public Sub New()
         Url = "https://www.google.com/accounts/ClientLogin"
-        ' Add Proxy if configured and enabled
-        If Me.UseProxy = True Then
-            SetProxy(Me)
-        End If
         ' Allows 15 seconds, i.e. 15000 ms, for the request.
         Timeout = CInt(Fix(New System.TimeSpan(0, 0, 15).TotalMilliseconds))
 
@@ -199,6 +195,10 @@ Public Class ClientLoginRequest
 
             Dim Result As ClientSecurityToken
 
+            ' Add Proxy if configured and enabled (set by the caller after New)
+            If Me.UseProxy = True Then
+                SetProxy(Me)
+            End If
             Result = LoginRaw(EmailAmp, Password, Service, Source, LoginCaptchaToken, LoginCaptchaAnswer)
             ' The token records the completed address, not the Email property as given.
             Result.Email = EmailAmp
