@@ -238,7 +238,7 @@ Partial Module Main
             WriteEventLog(msg, EventLogEntryType.Warning)
             msg = String.Format("Submit of job '{0}' for printer {1} failed." & vbCrLf & "{2}", Parms.JobTitle, pname, ExDesc(ex, False, False, False))
             SendStatus("joberror" & CmdSep & msg, 0)
-            TotalErrorCount += 1
+            Threading.Interlocked.Increment(TotalErrorCount)
             SystemRegistryKey.SetValue("TotalErrors", TotalErrorCount, Microsoft.Win32.RegistryValueKind.QWord)
         End Try
     End Sub

@@ -432,7 +432,7 @@ Partial Module Main
             WriteEventLog(errdesc, EventLogEntryType.Warning)
             errdesc = String.Format("Submit of job '{0}', for printer {1} failed.{2}{3}", Parms.JobTitle, PrinterOwner, vbCrLf, ExDesc(ex))
             SendStatus("joberror" & CmdSep & errdesc)
-            TotalErrorCount += 1
+            Threading.Interlocked.Increment(TotalErrorCount)
             SystemRegistryKey.SetValue("TotalErrors", TotalErrorCount, RegistryValueKind.QWord)
         End Try
     End Sub
