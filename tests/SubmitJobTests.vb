@@ -296,6 +296,15 @@ Public Class SubmitJobTests
             File.WriteAllText(Archived & "new.pdf", "x")
             Main.DeleteArchivedJobsThread()
             Assert.Equal({"new.pdf"}, Directory.GetFiles(Archived).Select(Function(f) Path.GetFileName(f)))
+            ' Before anything is archived there is no Archives folder, and nothing to clean.
+            Dim Files As String = Main.FileDirectory
+            Main.FileDirectory = Cloud.Data & "/unarchived/"
+            Directory.CreateDirectory(Main.FileDirectory)
+            Try
+                Main.DeleteArchivedJobsThread()
+            Finally
+                Main.FileDirectory = Files
+            End Try
 
             Main.LastErrorReportTime = Main.StartUpTime
             Ask("", "testerror")

@@ -479,6 +479,8 @@ Partial Module Main
 
     Friend Sub DeleteArchivedJobsThread()
         If Tracing Then MyTrace(TraceLevel.Info, ArchiveDays.ToString, 0)
+        ' Nothing archived yet: there is no Archives folder to clean.
+        If Not My.Computer.FileSystem.DirectoryExists(FileDirectory & "\Archives") Then Return
 
         For Each SubDir In My.Computer.FileSystem.GetDirectories(FileDirectory & "\Archives")
             If StopPrinting Then Exit For
