@@ -210,6 +210,9 @@ Public Class PrinterUtil
         ' 0.47. At ScalingFactor 50 it becomes 0.235.
         If PageFormattingMode < 2 Then
             Dim clipw, cliph As Integer
+            ' Each slot on the sheet sets its own scale, so the transform of the slot before must
+            ' not compound with it.
+            e.Graphics.ResetTransform()
             If mPrinter.IsScaled Then
                 clipw = e.Graphics.VisibleClipBounds.Width
                 cliph = e.Graphics.VisibleClipBounds.Height
@@ -243,6 +246,13 @@ Public Class PrinterUtil
                 If ScalePosition = 1 Then
                     xStart = PrintArea.Width * ScaleFactor / 2
                     yStart = PrintArea.Height * ScaleFactor / 2
+                End If
+                ' With several pages per sheet each page starts at its own slot. ScalePrintArea
+                ' gives the slot unscaled, so dividing by the scale places it under the transform.
+                If mJob.JobTicket.PagesPerSheet > 1 Then
+                    ScalePrintArea(mJob.ScalingFactor / 100, NupPosition, e.PageSettings.Landscape, PrintArea)
+                    xStart = PrintArea.X / ScaleFactor
+                    yStart = PrintArea.Y / ScaleFactor
                 End If
             End If
 
@@ -1189,7 +1199,7 @@ Public Class PrinterUtil
     ''' </summary>
     Public Sub FaxInitialize()
 
-        Dim number As Integer
+        Dim number As Long
         Dim startpos, endpos As Integer
         Dim target As String = ""
         Dim contactThread As Thread
@@ -1221,10 +1231,11 @@ Public Class PrinterUtil
                 End If
             End If
         End If
-        ' With dashes removed, a target that parses to a nonzero Integer is used as the fax
-        ' number. Anything else, including numbers above 2147483647, is treated as a contact name.
+        ' With dashes removed, a target that parses to a nonzero Long is used as the fax number,
+        ' so a ten-digit number with its area code is one too. Anything else is treated as a
+        ' contact name.
         Try
-            number = Integer.Parse(mTarget.Replace("-", ""))
+            number = Long.Parse(mTarget.Replace("-", ""))
         Catch ex As Exception
             number = 0
         End Try
