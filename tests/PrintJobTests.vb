@@ -275,6 +275,13 @@ Public Class PrintJobTests
             Dim Sent As String = Directory.GetDirectories(Outbox).Single
             Assert.Equal(2, Directory.GetFiles(Sent, "*.tiff").Length)
             Assert.Contains("To: 555-1234", File.ReadAllText(Path.Combine(Sent, "fax.txt")))
+            ' A ten-digit number with its area code is a number too, not a contact name.
+            Ticket = New CloudJobTicket
+            Ticket.print.AddVendorTicketItem("FaxTarget", "555-123-4567")
+            Id = Submit(Local, WritePdf(1), "application/pdf", Ticket)
+            Main.ProcessPrinters()
+            Assert.Equal("DONE", CloudJob(Id).Status)
+            Assert.Single(Directory.GetDirectories(Outbox), Function(d) File.ReadAllText(Path.Combine(d, "fax.txt")).Contains("To: 555-123-4567"))
         Finally
             Environment.SetEnvironmentVariable("FAX_FOLDER", Nothing)
             Undo()
@@ -405,6 +412,52 @@ Public Class PrintJobTests
             Main.MonochromeThreshold = 0
             Undo()
         End Try
+    End Sub
+
+    ' Two pages per sheet at half size, scaled through the Graphics transform (formatting mode 1),
+    ' share one sheet: the second page, black, fills the lower half.
+    <Fact>
+    Public Sub TwoPagesPerSheetShareTheSheet()
+        Dim Undo = Start()
+        Try
+            Main.PageFormattingMode = 1
+            Dim Gray As String = Path.Combine(Cloud.Data, "white-black.pdf")
+            Using Doc As New PdfSharp.Pdf.PdfDocument
+                Doc.AddPage()
+                Dim Page = Doc.AddPage()
+                Using g = PdfSharp.Drawing.XGraphics.FromPdfPage(Page)
+                    g.DrawRectangle(PdfSharp.Drawing.XBrushes.Black, 0, 0, Page.Width.Point, Page.Height.Point)
+                End Using
+                Doc.Save(Gray)
+            End Using
+            Dim Ticket As New CloudJobTicket
+            Ticket.print.AddVendorTicketItem("PagesPerSheet", "2")
+            Ticket.print.AddVendorTicketItem("PageScalingFactor", "50")
+            Dim Since As Date = Now
+            Dim Id = Submit(Printer("Windows"), Gray, "application/pdf", Ticket)
+            Main.ProcessPrinters()
+            Assert.Equal("DONE", CloudJob(Id).Status)
+            Dim Printed = CupsPdf(Since, Function(Pages, Landscape) Pages = 1)
+            Dim Reader As New Sorax
+            Reader.OpenPDF(Printed, Nothing, Nothing)
+            Using Canvas As New Drawing.Bitmap(1, 1), g = Drawing.Graphics.FromImage(Canvas), Shown As Drawing.Bitmap = Reader.GetPageBitmap(1, g, 0, 36)
+                Assert.True(Shown.GetPixel(Shown.Width \ 4, Shown.Height * 9 \ 10).R < 20)
+            End Using
+            Reader.ClosePDF()
+        Finally
+            Main.PageFormattingMode = 2
+            Undo()
+        End Try
+    End Sub
+
+    ' RAW data goes to the queue from a file that another reader holds open.
+    <Fact>
+    Public Sub RawFileOpenElsewherePrints()
+        Dim Raw As String = Path.Combine(Cloud.Data, "open.ps")
+        File.WriteAllText(Raw, "%!PS" & vbLf & "showpage" & vbLf)
+        Using Reader As New FileStream(Raw, FileMode.Open, FileAccess.Read, FileShare.Read)
+            Assert.Equal(0, RawPrinterHelper.SendFileToPrinter("CloudPDF", "open", Raw))
+        End Using
     End Sub
 
     ' A job that cannot print is reported ERROR and counted; the controller hears the cause.

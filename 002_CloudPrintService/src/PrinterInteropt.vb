@@ -655,7 +655,7 @@ Friend Class RawPrinterHelper
     ' Shows how to use the SendBytesToPrinter function.
     Public Shared Function SendFileToPrinter(ByVal szPrinterName As String, ByVal szDocName As String, ByVal szFileName As String) As Int32
         ' Open the file.
-        Dim fs As New FileStream(szFileName, FileMode.Open)
+        Dim fs As New FileStream(szFileName, FileMode.Open, FileAccess.Read)
         ' Create a BinaryReader on the file.
         Dim br As New BinaryReader(fs)
         ' Dim an array of bytes large enough to hold the file's contents.
