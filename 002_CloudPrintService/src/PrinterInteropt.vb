@@ -120,11 +120,16 @@ Public Class PrinterInterOp
                             pServerName = ""
                         End If
                     Else
-                        Throw New Win32Exception
+                        ' The error is taken before the buffer is freed, so neither is lost.
+                        Dim ex As New Win32Exception
+                        Marshal.FreeHGlobal(buffer)
+                        Throw ex
                     End If
                     Marshal.FreeHGlobal(buffer)
                 Else
-                    Throw New Win32Exception
+                    Dim ex As New Win32Exception
+                    Marshal.FreeHGlobal(buffer)
+                    Throw ex
                 End If
             Else
                 Throw New Win32Exception
@@ -149,14 +154,14 @@ Public Class PrinterInterOp
         ''' <summary>
         ''' Leaving pDevMode at 0 means no DEVMODE is passed, so the printer's own defaults apply.
         ''' </summary>
-        Public pDevMode As Integer
+        Public pDevMode As IntPtr
         Public permissions As Integer
     End Structure
 
     Public Declare Auto Function AddPortEx Lib "winspool.drv" (ByVal pName As String, ByVal pLevel As Integer, ByRef lpBuffer As PORT_INFO_1, ByVal pMonitorName As String) As Integer
     Public Declare Auto Function DeletePort Lib "winspool.drv" (ByVal pName As String, ByVal pLevel As Integer, ByVal pMonitorName As String) As Integer
-    Public Declare Auto Function OpenPrinter Lib "winspool.drv" (ByVal pPrinterName As String, ByRef phPrinter As IntPtr, ByVal pDefault As PrinterDefaults) As Integer
-    Public Declare Auto Function ResetPrinter Lib "winspool.drv" (ByRef phPrinter As IntPtr, pDefault As PrinterDefaults) As Integer
+    Public Declare Auto Function OpenPrinter Lib "winspool.drv" (ByVal pPrinterName As String, ByRef phPrinter As IntPtr, ByRef pDefault As PrinterDefaults) As Integer
+    Public Declare Auto Function ResetPrinter Lib "winspool.drv" (ByVal phPrinter As IntPtr, ByRef pDefault As PrinterDefaults) As Integer
 
     Public Declare Function DeletePrinter Lib "winspool.drv" (ByVal hPrinter As IntPtr) As Integer
     Public Declare Function ClosePrinter Lib "winspool.drv" (ByVal hPrinter As IntPtr) As Integer
@@ -441,7 +446,7 @@ Public Class PrinterInterOp
 
                 ' Name i starts i * 128 bytes into the buffer, so the third name (i = 2) starts at
                 ' byte 256.
-                PaperNames(i) = Marshal.PtrToStringUni(New IntPtr(ptr.ToInt32 + (i * 128)))
+                PaperNames(i) = Marshal.PtrToStringUni(New IntPtr(ptr.ToInt64 + (i * 128)))
             Next i
             Marshal.FreeCoTaskMem(lp)
             Return True
@@ -492,7 +497,7 @@ Public Class PrinterInterOp
 
             For i = 0 To nPapers - 1
 
-                MediaNames(i) = Marshal.PtrToStringUni(New IntPtr(ptr.ToInt32 + (i * 128)))
+                MediaNames(i) = Marshal.PtrToStringUni(New IntPtr(ptr.ToInt64 + (i * 128)))
             Next i
             Marshal.FreeCoTaskMem(lp)
             Return True
@@ -626,17 +631,23 @@ Friend Class RawPrinterHelper
                 If StartPagePrinter(hPrinter) Then
                     ' Write your printer-specific bytes to the printer.
                     ok = WritePrinter(hPrinter, pBytes, dwCount, dwWritten)
+                    ' A failure's error is read at once, before the calls below overwrite it.
+                    If Not ok Then dwError = Marshal.GetLastWin32Error()
                     EndPagePrinter(hPrinter)
+                Else
+                    dwError = Marshal.GetLastWin32Error()
                 End If
                 ' EndDocPrinter runs even when StartPagePrinter failed, so every started document
                 ' is ended.
                 EndDocPrinter(hPrinter)
+            Else
+                dwError = Marshal.GetLastWin32Error()
             End If
             ClosePrinter(hPrinter)
         End If
         ' If you did not succeed, GetLastError may give more information
-        ' about why not.
-        If Not ok Then
+        ' about why not. Only the open is left to read here: the later steps read theirs above.
+        If Not ok And dwError = 0 Then
             dwError = Marshal.GetLastWin32Error()
         End If
         If Tracing Then
@@ -699,18 +710,17 @@ Friend Class RawPrinterHelper
     Public Shared Function SendStringToPrinter(ByVal szPrinterName As String, ByVal szDocname As String, ByVal szString As String) As Boolean
         Dim pBytes As IntPtr
         Dim dwCount As Int32
-        ' How many characters are in the string?
-        dwCount = szString.Length()
+        ' How many bytes does the string take in the ANSI code page that the copy below uses?
+        dwCount = System.Text.Encoding.Default.GetByteCount(szString)
         ' Assume that the printer is expecting ANSI text, and then convert
         ' the string to ANSI text.
         pBytes = Marshal.StringToCoTaskMemAnsi(szString)
         ' Send the converted ANSI string to the printer.
-        SendBytesToPrinter(szPrinterName, szDocname, pBytes, dwCount)
+        Dim dwError As Int32 = SendBytesToPrinter(szPrinterName, szDocname, pBytes, dwCount)
         Marshal.FreeCoTaskMem(pBytes)
 
-        ' The result of SendBytesToPrinter is not used, and True is returned in every case.
-        ' Callers that need the outcome call SendBytesToPrinter directly.
-        Return True
+        ' True only when SendBytesToPrinter reports 0, that is, the data was written.
+        Return dwError = 0
     End Function 'SendStringToPrinter
 
     Public Shared Function WriteEscapeToPrinter(ByVal PrinterHDC As IntPtr, ByVal Data As String) As Boolean
@@ -727,8 +737,9 @@ Friend Class RawPrinterHelper
             MyTrace(TraceLevel.Info, Data, 0)
         End If
         'Get the data to the correct format:
-        bytData(0) = CByte(Data.Length)
-        bytData(1) = 0
+        ' The length prefix is a little-endian WORD: low byte first, then high byte.
+        bytData(0) = CByte(Data.Length And &HFF)
+        bytData(1) = CByte((Data.Length >> 8) And &HFF)
         ' ASCII encoding turns any character above 127 into "?". This keeps one byte per
         ' character, so the length prefix still matches.
         bytFormatted = System.Text.Encoding.ASCII.GetBytes(Data)
