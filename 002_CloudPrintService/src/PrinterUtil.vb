@@ -34,6 +34,7 @@ Public Class PrinterUtil
     Private mSorax As Sorax
     Private mPDF As PDFDocument4
     Private mGraphics As System.Drawing.Graphics
+    Private mDisplayBitmap As Bitmap
     Private mXPSException As Exception
     Private mDrawPageBoundary As Boolean
     Private mColorPrinter As Boolean
@@ -42,7 +43,8 @@ Public Class PrinterUtil
     ''' <summary>
     ''' FaxInitialize runs before the first page so that PrintPDFPage can collect TIFF pages.
     ''' Rendering starts at FromPage. With UseDisplayDC, a Graphics made from a bitmap of the
-    ''' embedded icon is used instead of the printer's for rendering, and EndPrint disposes it.
+    ''' embedded icon is used instead of the printer's for rendering, and EndPrint disposes it
+    ''' and its bitmap.
     ''' </summary>
     Private Sub PrintPDFDocument_BeginPrint(ByVal sender As Object, ByVal e As PrintEventArgs) Handles mPrintPDFDocument.BeginPrint
 
@@ -55,8 +57,10 @@ Public Class PrinterUtil
         mPrintPDFDocument.OriginAtMargins = False
         mCurrentPage = mPrintPDFDocument.PrinterSettings.FromPage
         If UseDisplayDC Then
-            Dim myIcon As New Icon(MyAssembly.GetManifestResourceStream(GetType(PrinterUtil), "printer.ico"))
-            mGraphics = Graphics.FromImage(myIcon.ToBitmap())
+            Using myIcon As New Icon(MyAssembly.GetManifestResourceStream(GetType(PrinterUtil), "printer.ico"))
+                mDisplayBitmap = myIcon.ToBitmap()
+            End Using
+            mGraphics = Graphics.FromImage(mDisplayBitmap)
         End If
 
     End Sub
@@ -72,6 +76,10 @@ Public Class PrinterUtil
             mGraphics.Dispose()
         End If
         mGraphics = Nothing
+        If mDisplayBitmap IsNot Nothing Then
+            mDisplayBitmap.Dispose()
+        End If
+        mDisplayBitmap = Nothing
 
     End Sub
 
@@ -1058,10 +1066,10 @@ Public Class PrinterUtil
                 If Tracing Then MyTrace(TraceLevel.Info, " devpagewidthpx=" & Pagewidth.ToString & ";devpageheightpx=" & pageheight.ToString & ";orientation=" & Parms.Orientation.ToString, 0)
                 If Tracing Then MyTrace(TraceLevel.Info, "   paperwidthin=" & Double.Parse(spl.DevMode.PaperWidthMicrons / 25400).ToString & ";paperheightin=" & Double.Parse(spl.DevMode.PaperHeightMicrons / 25400).ToString, 0)
 
-                ' Converts MaxResolution pixels to hundredths of an inch. For example, 2550 at 300
-                ' gives 850. The Integer variables round the result.
-                pageheight = Double.Parse(pageheight / MaxResolution) * 100
-                Pagewidth = Double.Parse(Pagewidth / MaxResolution) * 100
+                ' Converts MaxResolution pixels to XPS units of 1/96 inch. For example, 2550 at 300
+                ' gives 816. The Integer variables round the result.
+                pageheight = Double.Parse(pageheight / MaxResolution) * 96
+                Pagewidth = Double.Parse(Pagewidth / MaxResolution) * 96
 
                 If Tracing Then MyTrace(TraceLevel.Info, "    pagewidthpx=" & Pagewidth.ToString & ";pageheightpx=" & pageheight.ToString, 0)
 
@@ -1265,6 +1273,7 @@ Public Class PrinterUtil
             ' FindContact clears mTarget first, so an empty value means no match, or a lookup that
             ' failed.
             If mTarget.Length = 0 Then
+                mFaxServer.Disconnect()
                 Throw New PrintingException("Fax Contact '" & target & "' not found.")
             End If
 
@@ -1292,9 +1301,9 @@ Public Class PrinterUtil
     End Sub
 
     ''' <summary>
-    ''' Submits every collected TIFF as one fax in print order. The server is disconnected only
-    ''' after a successful submit. Page files are deleted only when tracing is off, and deletion
-    ''' stops at the first file that fails.
+    ''' Submits every collected TIFF as one fax in print order. The server is disconnected after
+    ''' the submit, whether it succeeded or not. Page files are deleted only when tracing is off,
+    ''' and deletion stops at the first file that fails.
     ''' </summary>
     Public Sub FaxFinish()
 
@@ -1317,13 +1326,14 @@ Public Class PrinterUtil
             mFaxDocument.Bodies = bodies
             submitresult = mFaxDocument.ConnectedSubmit2(mFaxServer, jobids)
             If Tracing Then MyTrace(TraceLevel.Info, "  result=" & submitresult.ToString, 0)
-            mFaxServer.Disconnect()
         Catch ex As System.Runtime.InteropServices.COMException
             MyTrace(TraceLevel.Error, ex.ToString, 0)
             Throw New PrintingException("Fax Submission Failed: " & ex.Message & " (" & Hex(ex.ErrorCode) & ")")
         Catch ex As System.IO.FileNotFoundException
             MyTrace(TraceLevel.Error, ex.ToString, 0)
             Throw New PrintingException("Fax Submission Failed: File Not Found")
+        Finally
+            mFaxServer.Disconnect()
         End Try
 
         If TraceFlag.Level = TraceLevel.Off Then
