@@ -414,36 +414,55 @@ Public Class PrintJobTests
         End Try
     End Sub
 
-    ' Two pages per sheet at half size, scaled through the Graphics transform (formatting mode 1),
-    ' share one sheet: the second page, black, fills the lower half.
+    ''' <summary>
+    ''' Prints the PDF on CloudPDF with the ticket and gives back its one printed sheet at 36 dpi.
+    ''' </summary>
+    Private Function PrintedSheet(ByVal Pdf As String, ByVal Ticket As CloudJobTicket) As Drawing.Bitmap
+        ' CupsPdf allows a second, so the sheet of the job before is not taken for this one.
+        Thread.Sleep(1100)
+        Dim Since As Date = Now
+        Dim Id = Submit(Printer("Windows"), Pdf, "application/pdf", Ticket)
+        Main.ProcessPrinters()
+        Assert.Equal("DONE", CloudJob(Id).Status)
+        Dim Reader As New Sorax
+        Reader.OpenPDF(CupsPdf(Since, Function(Pages, Landscape) Pages = 1), Nothing, Nothing)
+        Using Canvas As New Drawing.Bitmap(1, 1), g = Drawing.Graphics.FromImage(Canvas)
+            PrintedSheet = Reader.GetPageBitmap(1, g, 0, 36)
+        End Using
+        Reader.ClosePDF()
+    End Function
+
+    ' Scaled pages keep to the sheet. Two per sheet at half size through the Graphics transform
+    ' (formatting mode 1): the second page, black, fills the lower half. The black page alone at
+    ' 80%, centred (the default): it starts a tenth in, so the sheet's top-left quarter is black.
     <Fact>
-    Public Sub TwoPagesPerSheetShareTheSheet()
+    Public Sub ScaledPagesArePlacedOnTheSheet()
         Dim Undo = Start()
         Try
-            Main.PageFormattingMode = 1
-            Dim Gray As String = Path.Combine(Cloud.Data, "white-black.pdf")
+            Dim Pdf As String = Path.Combine(Cloud.Data, "white-black.pdf")
             Using Doc As New PdfSharp.Pdf.PdfDocument
                 Doc.AddPage()
                 Dim Page = Doc.AddPage()
                 Using g = PdfSharp.Drawing.XGraphics.FromPdfPage(Page)
                     g.DrawRectangle(PdfSharp.Drawing.XBrushes.Black, 0, 0, Page.Width.Point, Page.Height.Point)
                 End Using
-                Doc.Save(Gray)
+                Doc.Save(Pdf)
             End Using
+            Main.PageFormattingMode = 1
             Dim Ticket As New CloudJobTicket
             Ticket.print.AddVendorTicketItem("PagesPerSheet", "2")
             Ticket.print.AddVendorTicketItem("PageScalingFactor", "50")
-            Dim Since As Date = Now
-            Dim Id = Submit(Printer("Windows"), Gray, "application/pdf", Ticket)
-            Main.ProcessPrinters()
-            Assert.Equal("DONE", CloudJob(Id).Status)
-            Dim Printed = CupsPdf(Since, Function(Pages, Landscape) Pages = 1)
-            Dim Reader As New Sorax
-            Reader.OpenPDF(Printed, Nothing, Nothing)
-            Using Canvas As New Drawing.Bitmap(1, 1), g = Drawing.Graphics.FromImage(Canvas), Shown As Drawing.Bitmap = Reader.GetPageBitmap(1, g, 0, 36)
-                Assert.True(Shown.GetPixel(Shown.Width \ 4, Shown.Height * 9 \ 10).R < 20)
+            Using Sheet = PrintedSheet(Pdf, Ticket)
+                Assert.True(Sheet.GetPixel(Sheet.Width \ 4, Sheet.Height * 9 \ 10).R < 20, "2-up")
             End Using
-            Reader.ClosePDF()
+            Main.PageFormattingMode = 2
+            Ticket = New CloudJobTicket
+            Ticket.print.page_range = New PageRangeTicketItem
+            Ticket.print.page_range.interval.Add(New PageRangeInterval(2))
+            Ticket.print.AddVendorTicketItem("PageScalingFactor", "80")
+            Using Sheet = PrintedSheet(Pdf, Ticket)
+                Assert.True(Sheet.GetPixel(Sheet.Width \ 4, Sheet.Height \ 4).R < 20, "80%")
+            End Using
         Finally
             Main.PageFormattingMode = 2
             Undo()

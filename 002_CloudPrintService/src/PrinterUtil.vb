@@ -378,9 +378,10 @@ Public Class PrinterUtil
             If mJob.JobTicket.PagesPerSheet = 1 Then
                 PrintArea.Size = New Size(PrintArea.Width * ScaleFactor, PrintArea.Height * ScaleFactor)
                 If ScalePosition = 1 Then
-                    ' Centering takes half the reduced size, which assumes the area starts at
-                    ' (0,0). For example, 800x1000 at 0.5 becomes 400x500 at (200,250).
-                    PrintArea.Location = New Point(PrintArea.Width / 2, PrintArea.Height / 2)
+                    ' Centering puts half the freed width and height before the page, which
+                    ' assumes the area starts at (0,0). For example, 800x1000 at 0.8 becomes
+                    ' 640x800 at (80,100).
+                    PrintArea.Location = New Point(PrintArea.Width * (1 - ScaleFactor) / ScaleFactor / 2, PrintArea.Height * (1 - ScaleFactor) / ScaleFactor / 2)
                 End If
             ElseIf mJob.JobTicket.PagesPerSheet = 2 Then
                 ' Two-up halves the width in landscape and the height in portrait. Slot 2 starts
