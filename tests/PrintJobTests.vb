@@ -434,7 +434,7 @@ Public Class PrintJobTests
 
     ' Scaled pages keep to the sheet. Two per sheet at half size through the Graphics transform
     ' (formatting mode 1): the second page, black, fills the lower half. The black page alone at
-    ' 80%, centred (the default): it starts a tenth in, so the sheet's top-left quarter is black.
+    ' 80%, centered (the default): it starts a tenth in, so the sheet's top-left quarter is black.
     <Fact>
     Public Sub ScaledPagesArePlacedOnTheSheet()
         Dim Undo = Start()
