@@ -275,6 +275,13 @@ Public Class PrintJobTests
             Dim Sent As String = Directory.GetDirectories(Outbox).Single
             Assert.Equal(2, Directory.GetFiles(Sent, "*.tiff").Length)
             Assert.Contains("To: 555-1234", File.ReadAllText(Path.Combine(Sent, "fax.txt")))
+            ' A ten-digit number with its area code is a number too, not a contact name.
+            Ticket = New CloudJobTicket
+            Ticket.print.AddVendorTicketItem("FaxTarget", "555-123-4567")
+            Id = Submit(Local, WritePdf(1), "application/pdf", Ticket)
+            Main.ProcessPrinters()
+            Assert.Equal("DONE", CloudJob(Id).Status)
+            Assert.Single(Directory.GetDirectories(Outbox), Function(d) File.ReadAllText(Path.Combine(d, "fax.txt")).Contains("To: 555-123-4567"))
         Finally
             Environment.SetEnvironmentVariable("FAX_FOLDER", Nothing)
             Undo()
@@ -405,6 +412,71 @@ Public Class PrintJobTests
             Main.MonochromeThreshold = 0
             Undo()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Prints the PDF on CloudPDF with the ticket and gives back its one printed sheet at 36 dpi.
+    ''' </summary>
+    Private Function PrintedSheet(ByVal Pdf As String, ByVal Ticket As CloudJobTicket) As Drawing.Bitmap
+        ' CupsPdf allows a second, so the sheet of the job before is not taken for this one.
+        Thread.Sleep(1100)
+        Dim Since As Date = Now
+        Dim Id = Submit(Printer("Windows"), Pdf, "application/pdf", Ticket)
+        Main.ProcessPrinters()
+        Assert.Equal("DONE", CloudJob(Id).Status)
+        Dim Reader As New Sorax
+        Reader.OpenPDF(CupsPdf(Since, Function(Pages, Landscape) Pages = 1), Nothing, Nothing)
+        Using Canvas As New Drawing.Bitmap(1, 1), g = Drawing.Graphics.FromImage(Canvas)
+            PrintedSheet = Reader.GetPageBitmap(1, g, 0, 36)
+        End Using
+        Reader.ClosePDF()
+    End Function
+
+    ' Scaled pages keep to the sheet. Two per sheet at half size through the Graphics transform
+    ' (formatting mode 1): the second page, black, fills the lower half. The black page alone at
+    ' 80%, centered (the default): it starts a tenth in, so the sheet's top-left quarter is black.
+    <Fact>
+    Public Sub ScaledPagesArePlacedOnTheSheet()
+        Dim Undo = Start()
+        Try
+            Dim Pdf As String = Path.Combine(Cloud.Data, "white-black.pdf")
+            Using Doc As New PdfSharp.Pdf.PdfDocument
+                Doc.AddPage()
+                Dim Page = Doc.AddPage()
+                Using g = PdfSharp.Drawing.XGraphics.FromPdfPage(Page)
+                    g.DrawRectangle(PdfSharp.Drawing.XBrushes.Black, 0, 0, Page.Width.Point, Page.Height.Point)
+                End Using
+                Doc.Save(Pdf)
+            End Using
+            Main.PageFormattingMode = 1
+            Dim Ticket As New CloudJobTicket
+            Ticket.print.AddVendorTicketItem("PagesPerSheet", "2")
+            Ticket.print.AddVendorTicketItem("PageScalingFactor", "50")
+            Using Sheet = PrintedSheet(Pdf, Ticket)
+                Assert.True(Sheet.GetPixel(Sheet.Width \ 4, Sheet.Height * 9 \ 10).R < 20, "2-up")
+            End Using
+            Main.PageFormattingMode = 2
+            Ticket = New CloudJobTicket
+            Ticket.print.page_range = New PageRangeTicketItem
+            Ticket.print.page_range.interval.Add(New PageRangeInterval(2))
+            Ticket.print.AddVendorTicketItem("PageScalingFactor", "80")
+            Using Sheet = PrintedSheet(Pdf, Ticket)
+                Assert.True(Sheet.GetPixel(Sheet.Width \ 4, Sheet.Height \ 4).R < 20, "80%")
+            End Using
+        Finally
+            Main.PageFormattingMode = 2
+            Undo()
+        End Try
+    End Sub
+
+    ' RAW data goes to the queue from a file that another reader holds open.
+    <Fact>
+    Public Sub RawFileOpenElsewherePrints()
+        Dim Raw As String = Path.Combine(Cloud.Data, "open.ps")
+        File.WriteAllText(Raw, "%!PS" & vbLf & "showpage" & vbLf)
+        Using Reader As New FileStream(Raw, FileMode.Open, FileAccess.Read, FileShare.Read)
+            Assert.Equal(0, RawPrinterHelper.SendFileToPrinter("CloudPDF", "open", Raw))
+        End Using
     End Sub
 
     ' A job that cannot print is reported ERROR and counted; the controller hears the cause.

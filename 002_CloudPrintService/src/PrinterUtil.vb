@@ -34,6 +34,7 @@ Public Class PrinterUtil
     Private mSorax As Sorax
     Private mPDF As PDFDocument4
     Private mGraphics As System.Drawing.Graphics
+    Private mDisplayBitmap As Bitmap
     Private mXPSException As Exception
     Private mDrawPageBoundary As Boolean
     Private mColorPrinter As Boolean
@@ -42,7 +43,8 @@ Public Class PrinterUtil
     ''' <summary>
     ''' FaxInitialize runs before the first page so that PrintPDFPage can collect TIFF pages.
     ''' Rendering starts at FromPage. With UseDisplayDC, a Graphics made from a bitmap of the
-    ''' embedded icon is used instead of the printer's for rendering, and EndPrint disposes it.
+    ''' embedded icon is used instead of the printer's for rendering, and EndPrint disposes it
+    ''' and its bitmap.
     ''' </summary>
     Private Sub PrintPDFDocument_BeginPrint(ByVal sender As Object, ByVal e As PrintEventArgs) Handles mPrintPDFDocument.BeginPrint
 
@@ -55,8 +57,10 @@ Public Class PrinterUtil
         mPrintPDFDocument.OriginAtMargins = False
         mCurrentPage = mPrintPDFDocument.PrinterSettings.FromPage
         If UseDisplayDC Then
-            Dim myIcon As New Icon(MyAssembly.GetManifestResourceStream(GetType(PrinterUtil), "printer.ico"))
-            mGraphics = Graphics.FromImage(myIcon.ToBitmap())
+            Using myIcon As New Icon(MyAssembly.GetManifestResourceStream(GetType(PrinterUtil), "printer.ico"))
+                mDisplayBitmap = myIcon.ToBitmap()
+            End Using
+            mGraphics = Graphics.FromImage(mDisplayBitmap)
         End If
 
     End Sub
@@ -72,6 +76,10 @@ Public Class PrinterUtil
             mGraphics.Dispose()
         End If
         mGraphics = Nothing
+        If mDisplayBitmap IsNot Nothing Then
+            mDisplayBitmap.Dispose()
+        End If
+        mDisplayBitmap = Nothing
 
     End Sub
 
@@ -210,6 +218,9 @@ Public Class PrinterUtil
         ' 0.47. At ScalingFactor 50 it becomes 0.235.
         If PageFormattingMode < 2 Then
             Dim clipw, cliph As Integer
+            ' Each slot on the sheet sets its own scale, so the transform of the slot before must
+            ' not compound with it.
+            e.Graphics.ResetTransform()
             If mPrinter.IsScaled Then
                 clipw = e.Graphics.VisibleClipBounds.Width
                 cliph = e.Graphics.VisibleClipBounds.Height
@@ -243,6 +254,13 @@ Public Class PrinterUtil
                 If ScalePosition = 1 Then
                     xStart = PrintArea.Width * ScaleFactor / 2
                     yStart = PrintArea.Height * ScaleFactor / 2
+                End If
+                ' With several pages per sheet each page starts at its own slot. ScalePrintArea
+                ' gives the slot unscaled, so dividing by the scale places it under the transform.
+                If mJob.JobTicket.PagesPerSheet > 1 Then
+                    ScalePrintArea(mJob.ScalingFactor / 100, NupPosition, e.PageSettings.Landscape, PrintArea)
+                    xStart = PrintArea.X / ScaleFactor
+                    yStart = PrintArea.Y / ScaleFactor
                 End If
             End If
 
@@ -360,9 +378,10 @@ Public Class PrinterUtil
             If mJob.JobTicket.PagesPerSheet = 1 Then
                 PrintArea.Size = New Size(PrintArea.Width * ScaleFactor, PrintArea.Height * ScaleFactor)
                 If ScalePosition = 1 Then
-                    ' Centering takes half the reduced size, which assumes the area starts at
-                    ' (0,0). For example, 800x1000 at 0.5 becomes 400x500 at (200,250).
-                    PrintArea.Location = New Point(PrintArea.Width / 2, PrintArea.Height / 2)
+                    ' Centering puts half the freed width and height before the page, which
+                    ' assumes the area starts at (0,0). For example, 800x1000 at 0.8 becomes
+                    ' 640x800 at (80,100).
+                    PrintArea.Location = New Point(PrintArea.Width * (1 - ScaleFactor) / ScaleFactor / 2, PrintArea.Height * (1 - ScaleFactor) / ScaleFactor / 2)
                 End If
             ElseIf mJob.JobTicket.PagesPerSheet = 2 Then
                 ' Two-up halves the width in landscape and the height in portrait. Slot 2 starts
@@ -1048,10 +1067,10 @@ Public Class PrinterUtil
                 If Tracing Then MyTrace(TraceLevel.Info, " devpagewidthpx=" & Pagewidth.ToString & ";devpageheightpx=" & pageheight.ToString & ";orientation=" & Parms.Orientation.ToString, 0)
                 If Tracing Then MyTrace(TraceLevel.Info, "   paperwidthin=" & Double.Parse(spl.DevMode.PaperWidthMicrons / 25400).ToString & ";paperheightin=" & Double.Parse(spl.DevMode.PaperHeightMicrons / 25400).ToString, 0)
 
-                ' Converts MaxResolution pixels to hundredths of an inch. For example, 2550 at 300
-                ' gives 850. The Integer variables round the result.
-                pageheight = Double.Parse(pageheight / MaxResolution) * 100
-                Pagewidth = Double.Parse(Pagewidth / MaxResolution) * 100
+                ' Converts MaxResolution pixels to XPS units of 1/96 inch. For example, 2550 at 300
+                ' gives 816. The Integer variables round the result.
+                pageheight = Double.Parse(pageheight / MaxResolution) * 96
+                Pagewidth = Double.Parse(Pagewidth / MaxResolution) * 96
 
                 If Tracing Then MyTrace(TraceLevel.Info, "    pagewidthpx=" & Pagewidth.ToString & ";pageheightpx=" & pageheight.ToString, 0)
 
@@ -1189,7 +1208,7 @@ Public Class PrinterUtil
     ''' </summary>
     Public Sub FaxInitialize()
 
-        Dim number As Integer
+        Dim number As Long
         Dim startpos, endpos As Integer
         Dim target As String = ""
         Dim contactThread As Thread
@@ -1221,10 +1240,11 @@ Public Class PrinterUtil
                 End If
             End If
         End If
-        ' With dashes removed, a target that parses to a nonzero Integer is used as the fax
-        ' number. Anything else, including numbers above 2147483647, is treated as a contact name.
+        ' With dashes removed, a target that parses to a nonzero Long is used as the fax number,
+        ' so a ten-digit number with its area code is one too. Anything else is treated as a
+        ' contact name.
         Try
-            number = Integer.Parse(mTarget.Replace("-", ""))
+            number = Long.Parse(mTarget.Replace("-", ""))
         Catch ex As Exception
             number = 0
         End Try
@@ -1254,6 +1274,7 @@ Public Class PrinterUtil
             ' FindContact clears mTarget first, so an empty value means no match, or a lookup that
             ' failed.
             If mTarget.Length = 0 Then
+                mFaxServer.Disconnect()
                 Throw New PrintingException("Fax Contact '" & target & "' not found.")
             End If
 
@@ -1281,9 +1302,9 @@ Public Class PrinterUtil
     End Sub
 
     ''' <summary>
-    ''' Submits every collected TIFF as one fax in print order. The server is disconnected only
-    ''' after a successful submit. Page files are deleted only when tracing is off, and deletion
-    ''' stops at the first file that fails.
+    ''' Submits every collected TIFF as one fax in print order. The server is disconnected after
+    ''' the submit, whether it succeeded or not. Page files are deleted only when tracing is off,
+    ''' and deletion stops at the first file that fails.
     ''' </summary>
     Public Sub FaxFinish()
 
@@ -1306,13 +1327,14 @@ Public Class PrinterUtil
             mFaxDocument.Bodies = bodies
             submitresult = mFaxDocument.ConnectedSubmit2(mFaxServer, jobids)
             If Tracing Then MyTrace(TraceLevel.Info, "  result=" & submitresult.ToString, 0)
-            mFaxServer.Disconnect()
         Catch ex As System.Runtime.InteropServices.COMException
             MyTrace(TraceLevel.Error, ex.ToString, 0)
             Throw New PrintingException("Fax Submission Failed: " & ex.Message & " (" & Hex(ex.ErrorCode) & ")")
         Catch ex As System.IO.FileNotFoundException
             MyTrace(TraceLevel.Error, ex.ToString, 0)
             Throw New PrintingException("Fax Submission Failed: File Not Found")
+        Finally
+            mFaxServer.Disconnect()
         End Try
 
         If TraceFlag.Level = TraceLevel.Off Then
