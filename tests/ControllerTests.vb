@@ -57,6 +57,39 @@ Public Class ControllerTests
         End Using
     End Sub
 
+    ' A proxy the user's Internet Settings give as one plain host:port, for all protocols, is
+    ' the proxy for both http and https.
+    <Fact>
+    Public Sub ReadConfigurationTakesTheUsersProxyForAllProtocols()
+        Dim InternetSettings = "Software\Microsoft\Windows\CurrentVersion\Internet Settings"
+        Dim Found As New Dictionary(Of String, Object)
+        Using Key = Registry.CurrentUser.CreateSubKey(InternetSettings)
+            For Each Name In {"ProxyEnable", "ProxyServer"}
+                Found(Name) = Key.GetValue(Name)
+            Next
+            Key.SetValue("ProxyEnable", 1, RegistryValueKind.DWord)
+            Key.SetValue("ProxyServer", "proxy.example:8080")
+        End Using
+        Using Key = ServiceKey()
+            Key.SetValue("UseProxySettings", 1, RegistryValueKind.DWord)
+            Key.SetValue("LicenseKey", "")
+        End Using
+        Main.HttpProxy = "" : Main.HttpsProxy = "" : Main.UseProxy = False
+        Try
+            Main.ReadConfiguration()
+        Finally
+            Using Key = Registry.CurrentUser.CreateSubKey(InternetSettings)
+                For Each Value In Found
+                    If Value.Value Is Nothing Then Key.DeleteValue(Value.Key, False) Else Key.SetValue(Value.Key, Value.Value)
+                Next
+            End Using
+        End Try
+        Assert.Equal("http://proxy.example:8080", Main.HttpProxy)
+        Assert.Equal("http://proxy.example:8080", Main.HttpsProxy)
+        Assert.True(Main.UseProxy)
+        Main.UseProxy = False
+    End Sub
+
     <Fact>
     Public Sub EncryptStringIsUndoneByDecryptString()
         Dim Cipher = Util.EncryptString("p@ss wörd")

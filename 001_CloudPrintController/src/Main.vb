@@ -480,6 +480,7 @@ Module Main
             Else
                 SystemRegistryKey.DeleteValue("HttpProxyUri", False)
             End If
+            FromRegistryKey.Close()
         End If
         Dim HttpProxyUri As String = SystemRegistryKey.GetValue("HttpProxyUri", "")
         If Tracing Then MyTrace(Diagnostics.TraceLevel.Info, "   httpproxyuri=" & HttpProxyUri, 0)
@@ -495,6 +496,12 @@ Module Main
                 End If
                 If LineParts.StartsWith("https=") Then
                     HttpsProxy = "http://" & LineParts.Replace("https=", "")
+                    If UseProxySettings Then UseProxy = True
+                End If
+                ' One proxy for all protocols is stored as a plain host:port, without a prefix.
+                If LineParts.Length AndAlso Not LineParts.Contains("=") Then
+                    HttpProxy = "http://" & LineParts
+                    HttpsProxy = "http://" & LineParts
                     If UseProxySettings Then UseProxy = True
                 End If
             Next
