@@ -12,13 +12,14 @@ Imports CloudPrintController
 <Collection("Service registry")>
 Public Class ControllerJobTests
 
-    Private Shared Function RunInController(ByVal Job As CrossAppDomainDelegate) As Object
+    Private Shared Function RunInController(ByVal Job As CrossAppDomainDelegate, Optional ByVal Argument As Object = Nothing) As Object
         Dim Setup As New AppDomainSetup With {
             .ApplicationBase = AppDomain.CurrentDomain.BaseDirectory,
             .PrivateBinPath = "ctrl",
             .ConfigurationFile = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile}
         Dim Domain = AppDomain.CreateDomain("Controller", Nothing, Setup)
         Try
+            Domain.SetData("Argument", Argument)
             Domain.DoCallBack(Job)
             Return Domain.GetData("Result")
         Finally
@@ -131,6 +132,32 @@ Public Class ControllerJobTests
         AppDomain.CurrentDomain.SetData("Result", Form.StatusMessage.Text & " " & Offered & " " & Form.ContextMenuCancelAlarm.Enabled)
     End Sub
 
+    ' A status line the service sends while the loop runs on its thread-pool thread sets the
+    ' window's controls from the window's own thread.
+    <Fact>
+    Public Sub StatusMessagesFromThePoolReachTheWindowOnItsThread()
+        Assert.Equal("robot@example.com False", RunInController(AddressOf StatusMessagesNoWait))
+    End Sub
+
+    Private Shared Sub StatusMessagesNoWait()
+        Dim Form As New MainForm
+        Form.UpdateTimer.Stop()
+        If Form.Handle = IntPtr.Zero OrElse Form.LoginBox.Handle = IntPtr.Zero Then Return
+        Dim CrossThread As Boolean
+        AddHandler Form.LoginBox.TextChanged, Sub() CrossThread = CrossThread Or Form.LoginBox.InvokeRequired
+        Dim Queue = CType(GetType(MainForm).GetField("MessageQueue", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Form), BlockingQueue(Of String))
+        Queue.Enqueue("robotuser" & Main.CmdSep & "robot@example.com")
+        Queue.Enqueue("busy" & Main.CmdSep & "false")
+        Form.ProcessMessagesNoWait()
+        Dim Waited = Diagnostics.Stopwatch.StartNew
+        While Form.LoginBox.Text <> "robot@example.com" AndAlso Waited.ElapsedMilliseconds < 10000
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        End While
+        Queue.Stop()
+        AppDomain.CurrentDomain.SetData("Result", Form.LoginBox.Text & " " & CrossThread)
+    End Sub
+
     ' Submit sends the chosen file with its options (the paper from the printer's own list) to the
     ' cloud printer picked from the list the service sent, and keeps the file in the recent-file
     ' list (here under a test key).
@@ -172,6 +199,91 @@ Public Class ControllerJobTests
     <Fact>
     Public Sub ClosingTheWindowRemovesItsTrayIcon()
         Assert.True(RunInController(AddressOf DisposeWindow))
+    End Sub
+
+    ' A close asked for while the printers load is refused, and the window goes on taking the
+    ' service's messages.
+    <Fact>
+    Public Sub CloseRefusedWhilePrintersLoadKeepsTheMessages()
+        Assert.Equal("True True", RunInController(AddressOf CloseWhileLoading))
+    End Sub
+
+    Private Shared Sub CloseWhileLoading()
+        Dim Key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\CloudPrintTests\Controller")
+        Main.SystemRegistryKey = Key
+        Try
+            Dim Form As New MainForm
+            GetType(MainForm).GetField("PrinterLoadInProgress", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Form, True)
+            Dim Closing As New FormClosingEventArgs(CloseReason.UserClosing, False)
+            GetType(MainForm).GetMethod("MainForm_FormClosing", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, {Form, Closing})
+            Dim Queue = CType(GetType(MainForm).GetField("MessageQueue", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Form), BlockingQueue(Of String))
+            AppDomain.CurrentDomain.SetData("Result", Closing.Cancel & " " & Queue.Enqueue("busy" & Main.CmdSep & "false"))
+        Finally
+            Key.Close()
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\CloudPrintTests\Controller")
+        End Try
+    End Sub
+
+    ' A double click on the printer list away from any printer opens no name editor.
+    <Fact>
+    Public Sub DoubleClickOffThePrintersOpensNoEditor()
+        Assert.Equal(False, RunInController(AddressOf DoubleClickEmptyArea))
+    End Sub
+
+    Private Shared Sub DoubleClickEmptyArea()
+        Dim Form As New MainForm
+        If Form.PrinterList.Handle = IntPtr.Zero Then Return
+        Dim At As New MouseEventArgs(MouseButtons.Left, 2, 5, 60, 0)
+        GetType(MainForm).GetMethod("PrinterList_MouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, {Form.PrinterList, At})
+        GetType(MainForm).GetMethod("PrinterList_MouseDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, {Form.PrinterList, At})
+        AppDomain.CurrentDomain.SetData("Result", Form.DisplayNameInputBox.Visible)
+    End Sub
+
+    ' Upload Trace Files hands the Controller's trace to the web services and deletes it; when the
+    ' upload fails the error is shown and the trace is kept.
+    <Fact>
+    Public Sub UploadTraceFilesReportsAFailedUpload()
+        Using Cloud As New CloudPrintServerFixture
+            Assert.Equal("Trace file upload complete. 1 / True True", RunInController(AddressOf UploadTraces, {Cloud.Url & "/", Cloud.Data}))
+        End Using
+    End Sub
+
+    Private Shared Sub UploadTraces()
+        Dim Cloud = CType(AppDomain.CurrentDomain.GetData("Argument"), String())
+        Dim Folder = Path.GetDirectoryName(GetType(MainForm).Assembly.Location)
+        Dim Key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\CloudPrintTests\Controller")
+        Main.SystemRegistryKey = Key
+        Main.ProxyId = "tracetest"
+        Dim Results As New List(Of String)
+        Try
+            Dim Form As New MainForm
+            ' Closes the message box that reports a failure.
+            Dim Closer As New Timer With {.Interval = 200}
+            AddHandler Closer.Tick, Sub()
+                                        For Each Box In Application.OpenForms.OfType(Of Form).Where(Function(f) f IsNot Form).ToList
+                                            Box.Close()
+                                        Next
+                                    End Sub
+            Closer.Start()
+            For Each Url In {Cloud(0), "http://127.0.0.1:1/"}
+                Main.WebServicesUrl1 = Url : Main.WebServicesUrl2 = Url
+                File.WriteAllText(Path.Combine(Folder, "cloudprintcontroller.exe.tra"), "trace")
+                GetType(MainForm).GetMethod("UploadTraceFiles", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, Nothing)
+                If Url = Cloud(0) Then
+                    Results.Add(Form.StatusMessage.Text & " " & Directory.GetFiles(Path.Combine(Cloud(1), "webservices"), "*-tracetest-*-cloudprintcontroller.tra").Length)
+                Else
+                    Results.Add(Form.StatusMessage.Text.StartsWith("Unable to upload") & " " & (Directory.GetFiles(Folder, "*-cloudprintcontroller.tra").Length = 1))
+                End If
+            Next
+            Closer.Stop()
+        Finally
+            Key.Close()
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\CloudPrintTests\Controller")
+            For Each Trace In Directory.GetFiles(Folder, "*.tra")
+                File.Delete(Trace)
+            Next
+        End Try
+        AppDomain.CurrentDomain.SetData("Result", String.Join(" / ", Results))
     End Sub
 
     Private Shared Sub DisposeWindow()

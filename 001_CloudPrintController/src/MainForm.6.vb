@@ -142,22 +142,23 @@ Partial Public Class MainForm
                     If MessageParts.Length > 1 Then DisplayTrayMessage(MessageParts(1), ToolTipIcon.Warning)
                 Case "robotuser"
                     ' In DocumentationMode a fixed placeholder replaces the reported account in
-                    ' LoginBox.
+                    ' LoginBox. This loop runs on a thread-pool thread, so LoginBox is set on the
+                    ' UI thread.
                     If DocumentationMode Then
-                        LoginBox.Text = "xxxx@gmail.com"
+                        Me.Invoke(New MethodInvoker(Sub() LoginBox.Text = "xxxx@gmail.com"))
                     ElseIf MessageParts.Length > 1 Then
-                        LoginBox.Text = MessageParts(1)
+                        Me.Invoke(New MethodInvoker(Sub() LoginBox.Text = MessageParts(1)))
                     End If
                 Case "busy"
                     ' Only "busy" with a value other than "true" resets the tray icon to
-                    ' ProductIcon; "true" only sets the flag.
+                    ' ProductIcon (on the UI thread); "true" only sets the flag.
                     If MessageParts.Length > 1 Then
                         If MessageParts(1) = "true" Then
                             ServiceIsBusy = True
                         Else
                             ServiceIsBusy = False
                             BusyIcon = False
-                            TrayIcon.Icon = ProductIcon
+                            Me.Invoke(New MethodInvoker(Sub() TrayIcon.Icon = ProductIcon))
                         End If
                     End If
                 Case "printerlistitem"
@@ -515,10 +516,10 @@ Partial Public Class MainForm
             End If
             ' String.Contains is case-sensitive and ordinal; Option Compare Text does not apply
             ' here.
-            If LI.SubItems("Status").Text.Contains("Suspended") Then PrinterContextMenuSuspend.Checked = True
+            PrinterContextMenuSuspend.Checked = LI.SubItems("Status").Text.Contains("Suspended")
             PrinterContextMenuHold.Enabled = True
             PrinterContextMenuHold.Visible = True
-            If LI.SubItems("Status").Text.Contains("Held") Then PrinterContextMenuHold.Checked = True
+            PrinterContextMenuHold.Checked = LI.SubItems("Status").Text.Contains("Held")
             ' Idle or Quiet overrides Suspended and Held, clearing both checks.
             If LI.SubItems("Status").Text.Contains("Idle") Or LI.SubItems("Status").Text.Contains("Quiet") Then
                 PrinterContextMenuSuspend.Checked = False

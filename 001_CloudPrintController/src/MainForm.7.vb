@@ -148,6 +148,8 @@ Partial Public Class MainForm
 
     Private Sub PrinterList_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PrinterList.MouseDoubleClick
         If Tracing Then MyTrace(TraceLevel.Info, "", 0)
+        ' A double click away from any printer hits no item or subitem.
+        If DisplayNameLI Is Nothing OrElse DisplayNameSI Is Nothing Then Exit Sub
         DisplayNameLI.Checked = LIEnabled
 
         If DisplayNameSI.Name = "displayname" Then
@@ -197,6 +199,7 @@ Partial Public Class MainForm
 
     Private Sub UploadTraceFiles()
         Dim servicewasrunning As Boolean
+        Dim uploaderror As Exception = Nothing
         Dim traceid As String = Guid.NewGuid.ToString
         Dim outfile As String = My.Application.Info.DirectoryPath & "\" & traceid
 
@@ -223,23 +226,30 @@ Partial Public Class MainForm
             UpdateTimer.Stop()
             CloseTrace()
 
+            ' A trace file that is not there (say the service never ran) is skipped; any other
+            ' failure is reported below, after the service is started again, and the renamed trace
+            ' files are then kept.
             Try
                 My.Computer.FileSystem.RenameFile(My.Application.Info.DirectoryPath & "\cloudprintcontroller.exe.tra", traceid & "-cloudprintcontroller.tra")
                 UploadFile(outfile & "-cloudprintcontroller.tra")
+            Catch ex As IO.FileNotFoundException
             Catch ex As Exception
+                uploaderror = ex
             End Try
             Try
                 My.Computer.FileSystem.RenameFile(My.Application.Info.DirectoryPath & "\cloudprintservice.exe.tra", traceid & "-cloudprintservice.tra")
                 UploadFile(outfile & "-cloudprintservice.tra")
+            Catch ex As IO.FileNotFoundException
             Catch ex As Exception
+                uploaderror = ex
             End Try
 
             Try
-                My.Computer.FileSystem.DeleteFile(outfile & "-cloudprintcontroller.tra")
+                If uploaderror Is Nothing Then My.Computer.FileSystem.DeleteFile(outfile & "-cloudprintcontroller.tra")
             Catch ex As Exception
             End Try
             Try
-                My.Computer.FileSystem.DeleteFile(outfile & "-cloudprintservice.tra")
+                If uploaderror Is Nothing Then My.Computer.FileSystem.DeleteFile(outfile & "-cloudprintservice.tra")
             Catch ex As Exception
             End Try
             TraceFlag.Level = TraceLevel.Verbose
@@ -251,6 +261,7 @@ Partial Public Class MainForm
                 ServiceController.Refresh()
                 UpdateStatus()
             End If
+            If uploaderror IsNot Nothing Then Throw uploaderror
             SetStatusMessage(StatusMessageType.Ok, "Trace file upload complete.", Nothing)
 
         Catch ex As Exception
