@@ -336,6 +336,8 @@ Public Class JobListForm
             ' item, while Reprint, Release and ReSubmit re-check each item's status.
             Status = Lvi.SubItems("status").Text
             If Status = "Printed" Or Status = "Saved" Then
+                ' A printed job may be printed again, as the Reprint handler allows.
+                If Status = "Printed" Then JobContextMenuReprint.Enabled = True
                 JobContextMenuDelete.Enabled = True
             ElseIf Status = "Error" Then
                 JobContextMenuReprint.Enabled = True

@@ -326,6 +326,8 @@ Partial Public Class MainForm
 
         UpdateLicenseDisplay()
 
+        ' Each call shows a new bitmap of the light; the one it replaces is disposed below.
+        Dim OldLight As Image = StatusPicture.Image
         If ServiceController.Status = ServiceControllerStatus.Running Then
             If ServiceIsBusy Then
                 'change update interval for ServiceIsBusy
@@ -421,6 +423,7 @@ Partial Public Class MainForm
                 StatusPicture.Image = PauseLightIcon.ToBitmap()
                 ServiceStatusLabel.Text = "Stop Pending"
         End Select
+        If OldLight IsNot Nothing AndAlso OldLight IsNot StatusPicture.Image Then OldLight.Dispose()
 
         If ServiceIsBusy Then
             TrayIcon.Text = "Cloud Print Service (Busy)"

@@ -182,6 +182,7 @@ Partial Public Class MainForm
     ' CreateSubKey opens the key if "New Email Printer" already exists. A second click therefore
     ' reuses the same entry and rewrites its Type rather than adding another.
     Key.SetValue("Type", PrinterTypes.Email.ToString)
+    Key.Close()
 
     NewEmailPrinter = True   ' show properties dialog after new printer is created and showing
     MainFormVisibleChanged()
@@ -236,6 +237,7 @@ Partial Public Class MainForm
     Dim Key As Microsoft.Win32.RegistryKey = PrintersRegistryKey.CreateSubKey("New Disk Printer")
     ' As with the email printer, repeated clicks reuse the one "New Disk Printer" key.
     Key.SetValue("Type", PrinterTypes.Disk.ToString)
+    Key.Close()
 
     NewDiskPrinter = True   ' show properties dialog after new printer is created and showing
     MainFormVisibleChanged()

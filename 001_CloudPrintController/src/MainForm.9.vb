@@ -109,6 +109,8 @@ Partial Public Class MainForm
             If PrintAction = PrintAction.PrintToPreview Then bt.Save(My.Application.Info.DirectoryPath & "\Printer Sample Page 2.bmp")
             e.HasMorePages = False
         End If
+        VG.Dispose()
+        bt.Dispose()
 
     End Sub
 
@@ -147,6 +149,8 @@ Partial Public Class MainForm
         Graphics.DrawString(Mid(StrText, UpgradeZeros(b)), PrintFont, Brushes.Black, PrintArea, Formatter)
         'Draw the string on the graphic
         ImageGraphics.DrawString(Mid(StrText, UpgradeZeros(b)), PrintFont, Brushes.Black, ImagePrintArea, Formatter)
+        PrintFont.Dispose()
+        Formatter.Dispose()
         'Use charsfitted to update the index for the next loop iteration
 
         b += charsFitted
@@ -162,12 +166,13 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Mid counts from 1 and rejects a start of 0, so the unset index 0 maps to the first
-    ''' character.
+    ''' Mid counts from 1 and rejects a start of 0, so the 0-based index b maps to the Mid start
+    ''' one past it: the unset index 0 to the first character, and the count printed so far to
+    ''' the first character not yet printed.
     ''' </summary>
     Function UpgradeZeros(ByVal Input As Integer) As Integer
         If Input = 0 Then Return 1
-        Return Input
+        Return Input + 1
     End Function
 
 

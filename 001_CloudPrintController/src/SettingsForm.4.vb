@@ -55,6 +55,7 @@ Partial Public Class SettingsForm
             LocalBlackListedUsersAction = quietTimes.BlackListedUsersAction
             LocalBlackListedUsers = quietTimes.BlackListedUsers
         End If
+        quietTimes.Dispose()
     End Sub
 
     Private Sub SoundfileBrowseButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SoundfileBrowseButton.Click

@@ -30,6 +30,10 @@ Partial Public Class SpecialPrinterPropertiesForm
         '' Treat Closure the same as initial form load.
         FormLoad = True
 
+        '' Release the printer key; the next load opens it again. On OK AcceptButton_Click saves
+        '' to it and then releases it.
+        If DialogResult <> DialogResult.OK AndAlso PrinterRegistryKey IsNot Nothing Then PrinterRegistryKey.Close()
+
     End Sub
 
     Private Sub SpecialPrinterPropertiesForm_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
@@ -168,6 +172,7 @@ Partial Public Class SpecialPrinterPropertiesForm
             '' Save changes to Email Tab.
             SaveEmailTab()
         End If
+        PrinterRegistryKey.Close()
 
     End Sub
 
@@ -361,6 +366,7 @@ Partial Public Class SpecialPrinterPropertiesForm
         '' Save Printer Name.
         If PrinterNameBox.Text <> PrinterName Then
             '' Copy printer details and delete old key.
+            PrinterRegistryKey.Close()
             PrinterRegistryKey = CopyPrinterKey(PrinterName, PrinterNameBox.Text)
         End If
 

@@ -243,12 +243,13 @@ Partial Public Class SubmitForm
                     Try
                         SetStatusMessage(StatusMessageType.Processing, "Copying remote file to local temporary file...please wait.")
                         ' A file on a mapped network drive is copied to the temp folder under the
-                        ' same file name. A cancel or a failed copy exits without sending
-                        ' anything.
+                        ' same file name. A cancel or a failed copy shows its reason and exits
+                        ' without sending anything.
                         FilePath = My.Computer.FileSystem.SpecialDirectories.Temp & "\" & Path.GetFileName(FileListBox.Text)
                         My.Computer.FileSystem.CopyFile(FileListBox.Text, FilePath, FileIO.UIOption.AllDialogs, FileIO.UICancelOption.ThrowException)
                         Temp = True
                     Catch ex As System.Exception
+                        SetStatusMessage(StatusMessageType.Warning, ex.Message)
                         Exit Sub
                     End Try
                 End If
@@ -500,6 +501,7 @@ Partial Public Class SubmitForm
                 PortKey.SetValue("LastJobId", 0, RegistryValueKind.DWord)
                 ' This links the port to the cloud printer id.
                 PortKey.SetValue("GCPId", PrinterList.SelectedItems(0).Tag)
+                PortKey.Close()
 
                 SetStatusMessage(StatusMessageType.Processing, "Restarting Windows Print Spooler...please wait.")
                 Application.DoEvents()
@@ -551,13 +553,13 @@ Partial Public Class SubmitForm
 
                     SetStatusMessage(StatusMessageType.Ok, "Virtual Printer Created.")
                 Catch ex2 As Exception
-                    MyTrace(TraceLevel.Error, ex.ToString & ">" & PrinterName & ":" & DriverName & "<")
-                    Dim p1 As Integer = ex.Message.LastIndexOf(":")
+                    MyTrace(TraceLevel.Error, ex2.ToString & ">" & PrinterName & ":" & DriverName & "<")
+                    Dim p1 As Integer = ex2.Message.LastIndexOf(":")
                     Dim MessageText As String
                     If Not p1 = -1 Then
-                        MessageText = ex.Message.Substring(p1 + 1)
+                        MessageText = ex2.Message.Substring(p1 + 1)
                     Else
-                        MessageText = ex.Message
+                        MessageText = ex2.Message
                     End If
                     SetStatusMessage(StatusMessageType.Warning, MessageText)
                 End Try
@@ -682,8 +684,8 @@ Partial Public Class SubmitForm
         Dim FilePath As String = FileListBox.Text
         If Tracing Then MyTrace(TraceLevel.Info, "mrf=" & FilePath & ";mrp=" & SelectedPrinter)
 
-        ' FindString returns the first item that starts with the text, ignoring case.
-        I = FileListBox.FindString(FilePath)
+        ' FindStringExact returns the first item equal to the text, ignoring case.
+        I = FileListBox.FindStringExact(FilePath)
         If Not I = -1 Then
             FileListBox.Items.RemoveAt(I)
         End If
