@@ -63,6 +63,10 @@ Public Class ControllerTests
     Public Sub ReadConfigurationTakesTheUsersProxyForAllProtocols()
         Dim InternetSettings = "Software\Microsoft\Windows\CurrentVersion\Internet Settings"
         Dim Found As New Dictionary(Of String, Object)
+        Dim Existed As Boolean
+        Using Key = Registry.CurrentUser.OpenSubKey(InternetSettings)
+            Existed = Key IsNot Nothing
+        End Using
         Using Key = Registry.CurrentUser.CreateSubKey(InternetSettings)
             For Each Name In {"ProxyEnable", "ProxyServer"}
                 Found(Name) = Key.GetValue(Name)
@@ -83,6 +87,7 @@ Public Class ControllerTests
                     If Value.Value Is Nothing Then Key.DeleteValue(Value.Key, False) Else Key.SetValue(Value.Key, Value.Value)
                 Next
             End Using
+            If Not Existed Then Registry.CurrentUser.DeleteSubKey(InternetSettings)
         End Try
         Assert.Equal("http://proxy.example:8080", Main.HttpProxy)
         Assert.Equal("http://proxy.example:8080", Main.HttpsProxy)
