@@ -96,6 +96,26 @@ Public Class ServiceGcpTests
                End Sub
     End Function
 
+    ' The Controller stores a proxy for all protocols as one plain host:port; the service uses it
+    ' for http and https.
+    <Fact>
+    Public Sub ReadConfigurationTakesAProxyForAllProtocols()
+        Dim Key As RegistryKey = Registry.LocalMachine.CreateSubKey(KeyName)
+        Dim Old = {Key.GetValue("UseProxySettings"), Key.GetValue("HttpProxyUri")}
+        Key.SetValue("UseProxySettings", 1)
+        Key.SetValue("HttpProxyUri", "proxy.example:8080")
+        Main.GCP = New Interfaces
+        Try
+            Main.ReadConfiguration(True)
+        Finally
+            If Old(0) Is Nothing Then Key.DeleteValue("UseProxySettings", False) Else Key.SetValue("UseProxySettings", Old(0))
+            If Old(1) Is Nothing Then Key.DeleteValue("HttpProxyUri", False) Else Key.SetValue("HttpProxyUri", Old(1))
+        End Try
+        Assert.Equal("http://proxy.example:8080", Main.GCP.HttpProxy)
+        Assert.Equal("http://proxy.example:8080", Main.GCP.HttpsProxy)
+        Assert.True(Main.GCP.UseProxy)
+    End Sub
+
     ' A new authorization code gives the user's tokens and a robot account for this proxy, both
     ' kept in the registry; the next sign-in refreshes both and keeps the robot.
     <Fact>

@@ -342,6 +342,12 @@ Partial Module Main
                         GCP.HttpsProxy = "http://" & Proxy.Replace("https=", "")
                         GCP.UseProxy = True
                     End If
+                    ' One proxy for all protocols is stored as a plain host:port, without a prefix.
+                    If Proxy.Length AndAlso Not Proxy.Contains("=") Then
+                        GCP.HttpProxy = "http://" & Proxy
+                        GCP.HttpsProxy = "http://" & Proxy
+                        GCP.UseProxy = True
+                    End If
                 Next
                 If Tracing Then Util.MyTrace(TraceLevel.Info, "        useproxy=" & GCP.UseProxy, 0)
                 If Tracing Then Util.MyTrace(TraceLevel.Info, "       httpproxy=" & GCP.HttpProxy, 0)
