@@ -12,7 +12,7 @@ Imports CloudPrintService.GoogleCloudPrint
 <Collection("Service registry")>
 Public Class ServiceTests
 
-    Private Shared ReadOnly ServiceDir As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "002_CloudPrintService", "src", "bin", "Debug", "net48"))
+    Private Shared ReadOnly ServiceDir As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "CloudPrintService", "bin", "Debug", "net48"))
 
     ''' <summary>
     ''' A Mono registry of the service's own (MONO_REGISTRY_PATH), holding its key with Values and,

@@ -9,7 +9,7 @@ Imports Microsoft.Win32
 
 ''' <summary>
 ''' The controller's own part of Module Util; the part both programs use is
-''' 002_CloudPrintService\src\Util.vb, linked into this project.
+''' CloudPrintService\Util.vb, linked into this project.
 ''' </summary>
 Partial Module Util
 
