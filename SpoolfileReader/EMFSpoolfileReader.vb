@@ -628,7 +628,7 @@ Public Class EMFSpoolfileReader
         em.FontRecordPosition = SpoolBinaryReader.BaseStream.Position
         em.FontRecordSize = SpoolBinaryReader.ReadUInt32
         MyTrace(TraceLevel.Info, "  type=" & Hex(em.Type) & ";size=" & em.Size.ToString & ";datasize=" & em.DataSize.ToString & ";comid=" & em.CommentIdentifier.ToString _
-        & ";emfsrid=" & Hex(em.EMFSpoolRecordIdentifier) & ";frt=" & DirectCast(em.FontRecordType, SpoolerRecordTypes).ToString)
+        & ";emfsrid=" & Hex(em.EMFSpoolRecordIdentifier) & ";frt=" & em.FontRecordType.ToString)
         GetCommentRecord = em
     End Function
 
