@@ -214,7 +214,6 @@ Public Class DevMode
     ''' </summary>
     Public ReadOnly Property PaperSizeName() As String
         Get
-            Dim PaperSize As DevMode.DM_PAPERSIZE = CType(dmPaperSize, DevMode.DM_PAPERSIZE)
             ' The "__" replacement must run before the "_" replacement. If the order were swapped,
             ' a double underscore would become two spaces and the "#" would never appear. Removing
             ' "CUSTOM" leaves a leading space, and the Trim takes it off.
