@@ -9,7 +9,7 @@ Friend Module Util
     Dim sStack As String = System.Environment.StackTrace
     Dim Pos1 As Integer = sStack.IndexOf(sStartName)
     ' The first two matches are GetMethodName and MyTrace, so the third is the caller, returned as
-    ' "Util.Name"; a trace through the overload with parameters has one MyTrace frame more.
+    ' "Class.Name"; a trace through the overload with parameters has one MyTrace frame more.
     Pos1 = sStack.IndexOf(sStartName, Pos1 + 1)
     Pos1 = sStack.IndexOf(sStartName, Pos1 + 1)
     If sStack.Substring(Pos1).StartsWith(sStartName & "Util.MyTrace") Then Pos1 = sStack.IndexOf(sStartName, Pos1 + 1)
