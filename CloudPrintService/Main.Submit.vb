@@ -203,7 +203,7 @@ Partial Module Main
                                 SC = Job.Capabilities.AddCapability("psk:PageMediaSize", "Feature")
                                 SO = SC.AddOption("psk:" & Printerco.Name)
 
-                                If Tracing Then MyTrace(3, "  paper name matched=" & Printerco.Name & "(" & Printerco.DisplayName & ")")
+                                If Tracing Then MyTrace(TraceLevel.Info, "  paper name matched=" & Printerco.Name & "(" & Printerco.DisplayName & ")")
 
                                 Found = True
                                 Exit For
@@ -233,7 +233,7 @@ Partial Module Main
 
             SC = Job.Capabilities.AddCapability("psk:DocumentCollate", "Feature")
             ' Only 1 means collated; every other value is uncollated.
-            If Parms.Collate = 1 Then
+            If Parms.Collate = SpoolfileReader.DevMode.DM_COLLATE.[TRUE] Then
                 SC.AddOption("psk:Collated")
             Else
                 SC.AddOption("psk:Uncollated")
@@ -241,9 +241,9 @@ Partial Module Main
 
             SC = Job.Capabilities.AddCapability("psk:JobDuplexAllDocumentsContiguously", "Feature")
             ' Values other than 1 and 3, including 0, are sent as long-edge two-sided.
-            If Parms.Duplex = 1 Then
+            If Parms.Duplex = SpoolfileReader.DevMode.DM_DUPLEX.SIMPLEX Then
                 SC.AddOption("psk:OneSided")
-            ElseIf Parms.Duplex = 3 Then
+            ElseIf Parms.Duplex = SpoolfileReader.DevMode.DM_DUPLEX.HORIZONTAL Then
                 SC.AddOption("psk:TwoSidedShortEdge")
             Else
                 SC.AddOption("psk:TwoSidedLongEdge")
@@ -251,16 +251,16 @@ Partial Module Main
 
             SC = Job.Capabilities.AddCapability("psk:JobInputBin", "Feature")
             Select Case Parms.Source
-                Case 7, 15 'dmbinAUTO / dmbinFORMSOURCE - Automatically Select
+                Case SpoolfileReader.DevMode.DM_SOURCE.AUTO, SpoolfileReader.DevMode.DM_SOURCE.FORMSOURCE 'dmbinAUTO / dmbinFORMSOURCE - Automatically Select
                     SC.AddOption("psk:AutoSelect")
 
-                Case 8 'dmbinTRACTOR
+                Case SpoolfileReader.DevMode.DM_SOURCE.TRACTOR 'dmbinTRACTOR
                     SC.AddOption("psk:Tractor")
 
-                Case 4 'dmbinMANUAL
+                Case SpoolfileReader.DevMode.DM_SOURCE.MANUAL 'dmbinMANUAL
                     SC.AddOption("psk:Manual")
 
-                Case 14 'dmbinCASSETTE
+                Case SpoolfileReader.DevMode.DM_SOURCE.CASSETTE 'dmbinCASSETTE
                     SC.AddOption("psk:Cassette")
 
                 Case Else
@@ -296,11 +296,11 @@ Partial Module Main
             ' 1 uses the gray option found above, 2 means color, and any other value is sent as
             ' Unknown.
             Select Case Parms.Color
-                Case 1
+                Case SpoolfileReader.DevMode.DM_COLOR.MONOCHROME
                     SO = SC.AddOption(ccolor)
                     SO.AddPlainProperty("psk:DeviceBitsPerPixel", "24")
                     SO.AddPlainProperty("psk:DriverBitsPerPixel", "24")
-                Case 2
+                Case SpoolfileReader.DevMode.DM_COLOR.COLOR
                     SO = SC.AddOption("psk:Color")
                     SO.AddPlainProperty("psk:DeviceBitsPerPixel", "24")
                     SO.AddPlainProperty("psk:DriverBitsPerPixel", "24")
@@ -315,9 +315,9 @@ Partial Module Main
                     If Printercc.Name = "ns1:Colors" Then
                         SC = Job.Capabilities.AddCapability(Printercc.Name, "Feature")
                         Select Case Parms.Color
-                            Case 1 'monochrome
+                            Case SpoolfileReader.DevMode.DM_COLOR.MONOCHROME 'monochrome
                                 SO = SC.AddOption("Grey_CMY")
-                            Case 2 'color
+                            Case SpoolfileReader.DevMode.DM_COLOR.COLOR 'color
                                 SO = SC.AddOption("Color")
                         End Select
 
@@ -330,32 +330,32 @@ Partial Module Main
 
             SC = Job.Capabilities.AddCapability("psk:PageOutputQuality", "Feature")
             Select Case Parms.Quality
-                Case -1 'dmresDRAFT
+                Case SpoolfileReader.DevMode.DM_QUALITY.DRAFT 'dmresDRAFT
                     SC.AddOption("psk:Draft")
-                Case -4 'dmresHIGH
+                Case SpoolfileReader.DevMode.DM_QUALITY.HIGH 'dmresHIGH
                     SC.AddOption("psk:High")
                 ' Low resolution and unknown values both map to Default.
-                Case -2 'dmresLOW
+                Case SpoolfileReader.DevMode.DM_QUALITY.LOW 'dmresLOW
                     SC.AddOption("psk:Default")
-                Case -3 'dmresMEDIUM
+                Case SpoolfileReader.DevMode.DM_QUALITY.MEDIUM 'dmresMEDIUM
                     SC.AddOption("psk:Normal")
                 Case Else
                     SC.AddOption("psk:Default")
             End Select
 
             ' With device font substitution, the TrueType mode below falls through to Automatic.
-            If Parms.TToption = 3 Then 'dmttSUBDEV
+            If Parms.TToption = SpoolfileReader.DevMode.DM_TTOption.SUBDEV Then 'dmttSUBDEV
                 SC = Job.Capabilities.AddCapability("psk:PageDeviceFontSubstitution", "Feature")
                 SC.AddOption("psk:On")
             End If
 
             SC = Job.Capabilities.AddCapability("psk:PageTrueTypeFontMode", "Feature")
             Select Case Parms.TToption
-                Case 1 'dmttBITMAP
+                Case SpoolfileReader.DevMode.DM_TTOption.BITMAP 'dmttBITMAP
                     SC.AddOption("psk:RenderAsBitmap")
-                Case 2 'dmttDOWNLOAD
+                Case SpoolfileReader.DevMode.DM_TTOption.DOWNLOAD 'dmttDOWNLOAD
                     SC.AddOption("psk:DownloadAsNativeTrueTypeFont")
-                Case 4 'dmttDOWNLOAD_OUTLINE
+                Case SpoolfileReader.DevMode.DM_TTOption.OUTLINE 'dmttDOWNLOAD_OUTLINE
                     SC.AddOption("psk:DownloadAsOutlineFont")
                 Case Else
                     SC.AddOption("psk:Automatic")
@@ -377,20 +377,20 @@ Partial Module Main
                         SO.AddScoredProperty("psk:PresentationDirection", "RightBottom")
                 End Select
 
-                If Parms.Border = 0 Then
+                If Parms.Border = BorderFlags.BORDER_PRINT Then
                     SO.AddScoredProperty("ns0000:Borders", "ns0000:On")
                 End If
             End If
 
             ' Page order values other than 0 to 2 add no page order feature.
             Select Case Parms.PageOrder
-                Case 0 'normal page order
+                Case PageOrderFlags.NORMAL_PRINT 'normal page order
                     SC = Job.Capabilities.AddCapability("psk:JobPageOrder", "Feature")
                     SO = SC.AddOption("psk:Normal")
-                Case 1 'reverse page order
+                Case PageOrderFlags.REVERSE_PRINT 'reverse page order
                     SC = Job.Capabilities.AddCapability("psk:JobPageOrder", "Feature")
                     SO = SC.AddOption("psk:Reverse")
-                Case 2 'booklet
+                Case PageOrderFlags.BOOKLET_PRINT 'booklet
                     SC = Job.Capabilities.AddCapability("psk:JobPageOrder", "Feature")
                     SO = SC.AddOption("psk:Booklet")
             End Select
