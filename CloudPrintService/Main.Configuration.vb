@@ -323,7 +323,7 @@ Partial Module Main
 
         'Set the maximum number of service points
         ServicePointManager.MaxServicePoints = 10
-        ServicePointManager.SecurityProtocol = CType(SecurityProtocolType.Tls12 Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls, SecurityProtocolType)
+        ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12 Or SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls
 
         'Proxy settings
         UseProxySettings = SystemRegistryKey.GetValue("UseProxySettings", True)

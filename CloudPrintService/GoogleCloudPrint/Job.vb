@@ -460,8 +460,8 @@ Partial Public Class Job
             ' The counts are multiplied by Copies only here, after printing; for example, 3
             ' physical pages with Copies = 2 reports 6. Copies is 1 when no PrinterSettings were
             ' built.
-            Me.PhysicalPagesPrinted = CInt(Me.PhysicalPagesPrinted * Copies)
-            Me.LogicalPagesPrinted = CInt(Me.LogicalPagesPrinted * Copies)
+            Me.PhysicalPagesPrinted = Me.PhysicalPagesPrinted * Copies
+            Me.LogicalPagesPrinted = Me.LogicalPagesPrinted * Copies
             ' The second report carries the final page counts, already including copies.
             If Not Me.IsArchived Then Main.GCP.SendControl(Me, 0, "", Me.LogicalPagesPrinted, Me.PhysicalPagesPrinted, Me.GcpVersion)
             If Util.Tracing Then
