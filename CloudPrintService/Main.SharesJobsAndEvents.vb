@@ -183,7 +183,7 @@ Partial Module Main
     End Sub
 
     Public Sub ProcessJobQueue()
-        Dim MessageFrom As String = ""
+        Dim JobFilePath As String = ""
         Dim ErrorMsg As String
         Dim PJ As JobParms = Nothing
 
@@ -194,7 +194,7 @@ Partial Module Main
             System.Threading.Thread.Sleep(SubmitDelay)
             If Tracing Then MyTrace(TraceLevel.Info, "  queue=" & PrintJobQueue.Count.ToString(), 0)
             Try
-                MessageFrom = CStr(PrintJobQueue.Peek)
+                JobFilePath = CStr(PrintJobQueue.Peek)
             Catch ex As Exception
                 Exit While
             End Try
@@ -203,29 +203,29 @@ Partial Module Main
                 ' Opening with FileShare.None fails while another process still has the file open.
                 ' A file still being written therefore stays at the head of the queue and is
                 ' retried after the next SubmitDelay.
-                Dim TestStream As New FileStream(MessageFrom, FileMode.Open, FileAccess.ReadWrite, FileShare.None) 'This is to create an error if the original file is still being written
+                Dim TestStream As New FileStream(JobFilePath, FileMode.Open, FileAccess.ReadWrite, FileShare.None) 'This is to create an error if the original file is still being written
                 TestStream.Close()
             Catch ex As System.IO.FileNotFoundException
-                If Tracing Then MyTrace(TraceLevel.Info, "  file gone:" & MessageFrom, 0)
+                If Tracing Then MyTrace(TraceLevel.Info, "  file gone:" & JobFilePath, 0)
                 ' A vanished file is removed and the loop goes on with the other queued files.
-                MessageFrom = CStr(PrintJobQueue.Dequeue)
+                JobFilePath = CStr(PrintJobQueue.Dequeue)
                 Continue While
             Catch ex As Exception
-                If Tracing Then MyTrace(TraceLevel.Info, "  file busy:" & MessageFrom, 0)
+                If Tracing Then MyTrace(TraceLevel.Info, "  file busy:" & JobFilePath, 0)
                 Continue While
             End Try
 
-            MessageFrom = CStr(PrintJobQueue.Dequeue)
+            JobFilePath = CStr(PrintJobQueue.Dequeue)
             PJ = Nothing
 
             Try
                 Dim PrinterId As String
-                PrinterId = My.Computer.FileSystem.ReadAllText(Path.GetDirectoryName(MessageFrom) & "\" & "PrinterId.txt")
+                PrinterId = My.Computer.FileSystem.ReadAllText(Path.GetDirectoryName(JobFilePath) & "\" & "PrinterId.txt")
 
                 ' Spool files are converted to XPS or PDF according to Spl2Xps before submission.
                 ' The source file is marked for deletion in both branches.
-                If Path.GetExtension(MessageFrom).ToLower = ".spl" Then
-                    PJ = New JobParms(PrinterId, MessageFrom)
+                If Path.GetExtension(JobFilePath).ToLower = ".spl" Then
+                    PJ = New JobParms(PrinterId, JobFilePath)
                     PJ.DeleteFile = True
                     If Spl2Xps = True Then
                         PrinterUtil.SPL2XPSTXT(PJ)
@@ -235,7 +235,7 @@ Partial Module Main
                     SubmitJob(PJ)
                     Continue While
                 Else
-                    PJ = New JobParms(PrinterId, MessageFrom)
+                    PJ = New JobParms(PrinterId, JobFilePath)
                     PJ.DeleteFile = True
                     SubmitJob(PJ)
                 End If
@@ -243,7 +243,7 @@ Partial Module Main
             Catch ex As Exception
                 MyTrace(TraceLevel.Error, ex.ToString, 0)
                 ' When no job has been created for this file, the message names the file.
-                ErrorMsg = String.Format("Submit of job '{0}' failed." & vbCrLf & "{1}", If(PJ Is Nothing, Path.GetFileName(MessageFrom), PJ.JobTitle), ExDesc(ex, False, False, False))
+                ErrorMsg = String.Format("Submit of job '{0}' failed." & vbCrLf & "{1}", If(PJ Is Nothing, Path.GetFileName(JobFilePath), PJ.JobTitle), ExDesc(ex, False, False, False))
                 WriteEventLog(ErrorMsg, EventLogEntryType.Warning)
                 SendStatus("joberror" & CmdSep & ErrorMsg, 0)
 

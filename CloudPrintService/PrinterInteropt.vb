@@ -314,7 +314,7 @@ Public Class PrinterInterOp
 
     End Function
     Public Shared Function GetDCCollation(ByVal PrinterName As String, ByVal PortName As String, ByRef CollationAvailable As Boolean) As Boolean
-        Dim nBins As Integer
+        Dim nCollate As Integer
 
         If Tracing Then
             MyTrace(TraceLevel.Info, PrinterName & "/" & PortName, 0)
@@ -323,18 +323,18 @@ Public Class PrinterInterOp
             PortName = PortName.Remove(PortName.Length - 1, 1)
         End If
 
-        nBins = DeviceCapabilities(PrinterName, PortName, DCIndex.Collate, IntPtr.Zero, IntPtr.Zero)
+        nCollate = DeviceCapabilities(PrinterName, PortName, DCIndex.Collate, IntPtr.Zero, IntPtr.Zero)
 
         ' -1 is a failed query, 0 means no collation, and any other value means collation is
         ' supported.
-        If nBins = -1 Then
+        If nCollate = -1 Then
             If Tracing Then
-                MyTrace(TraceLevel.Info, "  result=" & nBins.ToString & ";" & Util.Win32ErrorText(Marshal.GetLastWin32Error), 0)
+                MyTrace(TraceLevel.Info, "  result=" & nCollate.ToString & ";" & Util.Win32ErrorText(Marshal.GetLastWin32Error), 0)
             End If
             CollationAvailable = False
             GetDCCollation = False
         Else
-            If nBins = 0 Then
+            If nCollate = 0 Then
                 CollationAvailable = False
             Else
                 CollationAvailable = True
