@@ -160,7 +160,7 @@ Partial Public Class SettingsForm
     ''' <summary>
     ''' The values are not in display order. Clear is 0, and any value not listed in
     ''' SetStatusMessage keeps the current image but still replaces the text. Ok and Processing
-    ''' are the names SettingsForm.2.vb uses for Success and Busy.
+    ''' are the names SettingsForm.LoadAndBasicTab.vb uses for Success and Busy.
     ''' </summary>
     Private Enum StatusMessageType As Integer
         Clear = 0
