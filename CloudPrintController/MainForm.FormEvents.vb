@@ -60,7 +60,7 @@ Partial Public Class MainForm
 
         ' UpdateTimeout is in seconds.
         UpdateTimer.Interval = UpdateTimeout * 1000
-        IPEndPoint.Port = CType(StatusPort, Integer)
+        IPEndPoint.Port = StatusPort
         Try
             ' Binding the status port is the single-instance check. If the bind fails, the form
             ' assumes another copy already owns the port and refuses to load, so the listener must
@@ -124,15 +124,15 @@ Partial Public Class MainForm
         If WindowState = FormWindowState.Normal And Not FormLoad Then
             ' Position is stored only in the Normal state, so minimized or maximized coordinates
             ' never replace the saved ones.
-            SystemRegistryKey.SetValue("MainWindowTop", CType(Me.Location.Y, Integer), RegistryValueKind.DWord)
-            SystemRegistryKey.SetValue("MainWindowLeft", CType(Me.Location.X, Integer), RegistryValueKind.DWord)
+            SystemRegistryKey.SetValue("MainWindowTop", Me.Location.Y, RegistryValueKind.DWord)
+            SystemRegistryKey.SetValue("MainWindowLeft", Me.Location.X, RegistryValueKind.DWord)
 
             ' The screen index is found by device name. If no screen matches, the stored index is
             ' left unchanged.
             For I As Integer = 0 To System.Windows.Forms.Screen.AllScreens.Length - 1
 
                 If System.Windows.Forms.Screen.AllScreens(I).DeviceName = System.Windows.Forms.Screen.FromControl(Me).DeviceName Then
-                    SystemRegistryKey.SetValue("MainWindowScreen", CType(I, Integer), RegistryValueKind.DWord)
+                    SystemRegistryKey.SetValue("MainWindowScreen", I, RegistryValueKind.DWord)
                     Exit For
                 End If
 
@@ -157,7 +157,7 @@ Partial Public Class MainForm
             For I As Integer = 0 To System.Windows.Forms.Screen.AllScreens.Length - 1
 
                 If System.Windows.Forms.Screen.AllScreens(I).DeviceName = System.Windows.Forms.Screen.FromControl(Me).DeviceName Then
-                    SystemRegistryKey.SetValue("MainWindowScreen", CType(I, Integer), RegistryValueKind.DWord)
+                    SystemRegistryKey.SetValue("MainWindowScreen", I, RegistryValueKind.DWord)
                     Exit For
                 End If
 
@@ -612,7 +612,7 @@ Partial Public Class MainForm
             ' denied and is passed to CheckAccess. Code 1056 means the service is already running
             ' and is ignored.
             If ex.InnerException IsNot Nothing AndAlso TypeOf ex.InnerException Is Win32Exception Then
-                MyTrace(TraceLevel.Error, "win32 error=" & CType(CType(ex.InnerException, Win32Exception).NativeErrorCode(), Integer).ToString)
+                MyTrace(TraceLevel.Error, "win32 error=" & CType(ex.InnerException, Win32Exception).NativeErrorCode().ToString)
                 If CType(ex.InnerException, Win32Exception).NativeErrorCode() = 5 Then
                     CheckAccess("start")
                     Exit Sub
@@ -636,7 +636,7 @@ Partial Public Class MainForm
             ServiceController.Continue()
         Catch ex As Exception
             If ex.InnerException IsNot Nothing AndAlso TypeOf ex.InnerException Is Win32Exception Then
-                MyTrace(TraceLevel.Error, "win32 error=" & CType(CType(ex.InnerException, Win32Exception).NativeErrorCode(), Integer).ToString)
+                MyTrace(TraceLevel.Error, "win32 error=" & CType(ex.InnerException, Win32Exception).NativeErrorCode().ToString)
                 If CType(ex.InnerException, Win32Exception).NativeErrorCode() = 5 Then
                     CheckAccess("start")
                     Exit Sub
