@@ -125,7 +125,7 @@ Partial Public Class MainForm
     Private Sub FileMenuTrace_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileMenuTrace.Click
         If FileMenuTrace.Checked Then
             TraceFlag.Level = TraceLevel.Verbose
-            SystemRegistryKey.SetValue("Trace", 4, RegistryValueKind.DWord)
+            SystemRegistryKey.SetValue("Trace", CInt(TraceLevel.Verbose), RegistryValueKind.DWord)
             HelpMenuEmailTrace.Enabled = True
             HelpMenuEmailTrace.Visible = True
         Else
