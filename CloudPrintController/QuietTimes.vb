@@ -18,7 +18,7 @@ Public Class QuietTimes
     ''' </summary>
     Public BlackListedUsers() As String
 
-    Private Sub SharingForm_KeyUp(sender As Object, e As KeyEventArgs) Handles MyBase.KeyUp
+    Private Sub QuietTimes_KeyUp(sender As Object, e As KeyEventArgs) Handles MyBase.KeyUp
         If e.KeyData = Keys.F1 Then
             Help.ShowHelp(Me, My.Application.Info.DirectoryPath + "\Help.chm", HelpNavigator.TopicId, "116")
             e.Handled = True
