@@ -310,16 +310,16 @@ Module Main
 
         DumpJson = SystemRegistryKey.GetValue("DumpJson", False)
         If Tracing Then MyTrace(Diagnostics.TraceLevel.Info, "       dumpjson=" & DumpJson.ToString, 0)
-        Dim str As String = Nothing
+        Dim AutoStartCommand As String = Nothing
         ' Auto-start is read from the machine-wide Run key, not from this program's key. A missing
         ' or empty "Cloud Print Service Controller" value means off. The key is opened read-only
         ' and closed at once.
         Dim RunKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", False)
         If RunKey IsNot Nothing Then
-            str = RunKey.GetValue("Cloud Print Service Controller", Nothing)
+            AutoStartCommand = RunKey.GetValue("Cloud Print Service Controller", Nothing)
             RunKey.Close()
         End If
-        If str Is Nothing OrElse str.Length = 0 Then
+        If AutoStartCommand Is Nothing OrElse AutoStartCommand.Length = 0 Then
             AutoStart = False
         Else
             AutoStart = True
