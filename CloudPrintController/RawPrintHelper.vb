@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Sends a file's bytes to a printer as a RAW document, through the service's
-''' RawPrinterHelper (PrinterInteropt.vb, linked into this project).
+''' RawPrinterHelper (PrinterInterOp.vb, linked into this project).
 ''' </summary>
 Public Class RawPrintHelper
 

@@ -15,7 +15,7 @@ Partial Module Util
 
     ''' <summary>
     ''' The spooler's level 2 printer information (PrinterInterOp.PRINTER_INFO_2 of the service's
-    ''' PrinterInteropt.vb), under the name the controller uses.
+    ''' PrinterInterOp.vb), under the name the controller uses.
     ''' </summary>
     <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Auto)>
     Public Class PRINTER_INFO_2

@@ -17,7 +17,7 @@ Imports System.Threading
 ''' module in its own Partial Module Util. Members here use only what both Main modules declare
 ''' (_s, LicenseCode, SystemRegistryKey, WebServicesUrl1/2, UserAgent, UpdateSeq, ErrorReporting,
 ''' DisableErrorReporting, StartUpTime, LastErrorReportTime, FileDirectory, LogErrorsToDisk,
-''' LogHeader, LogDelimiter); the controller also compiles the service's PrinterInteropt.vb, hence
+''' LogHeader, LogDelimiter); the controller also compiles the service's PrinterInterOp.vb, hence
 ''' Win32ErrorText and GetWindowsPrinterDevMode here.
 ''' </summary>
 Partial Module Util
