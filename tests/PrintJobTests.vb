@@ -8,7 +8,7 @@ Imports CloudPrintService.GoogleCloudPrint.DeviceDescription
 
 ' Cloud jobs reaching the local printers: fetched by polling or on the XMPP push, downloaded,
 ' printed (PDF and RAW on the CUPS queue CloudPDF, an Email printer, a Disk printer, a fax) and
-' reported back to the stand-in cloud, and the rules ProcessJobs applies, through 002's own code.
+' reported back to the stand-in cloud, and the rules ProcessJobs applies, through the service's own code.
 <Collection("Service registry")>
 Public Class PrintJobTests
     Implements IClassFixture(Of CloudPrintServerFixture)

@@ -52,7 +52,7 @@ Public Class CloudPrintServerFixture
 End Class
 
 ' The service's sign-in (OAuth2 user and robot account), the registration of its printers and the
-' job notification, through 002's own code against the stand-in cloud.
+' job notification, through the service's own code against the stand-in cloud.
 <Collection("Service registry")>
 Public Class ServiceGcpTests
     Implements IClassFixture(Of CloudPrintServerFixture)

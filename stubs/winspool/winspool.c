@@ -1,5 +1,5 @@
 /*
- * Stand-in for the Windows spooler calls (winspool.drv) that 001 and 002 reach, for Mono on
+ * Stand-in for the Windows spooler calls (winspool.drv) that the Controller and the service reach, for Mono on
  * Linux: Mono loads libwinspool.drv.so from the program's folder for DllImport("winspool.drv").
  * It answers for the print queues CUPS knows: GetPrinter (level 2) describes the CUPS queue,
  * DeviceCapabilities answers the simple yes/no and count queries, and a RAW document
@@ -36,7 +36,7 @@
 #define DC_COLLATE 22
 #define DC_COLORDEVICE 32
 
-/* PRINTER_INFO_2 as 002's PrinterInterOp.PRINTER_INFO_2 marshals it (LPTStr = char * here). */
+/* PRINTER_INFO_2 as the service's PrinterInterOp.PRINTER_INFO_2 marshals it (LPTStr = char * here). */
 typedef struct {
     char *pServerName, *pPrinterName, *pShareName, *pPortName, *pDriverName, *pComment, *pLocation;
     void *pDevMode;
