@@ -247,6 +247,7 @@ Partial Module Main
                         Return
                     Else
                         If Tracing() Then MyTrace(TraceLevel.Info, "  printer thread already running", 0)
+                        printer.JobPushed = True
                         Return
                     End If
                 End SyncLock

@@ -2,7 +2,8 @@ Imports CloudPrintService.GoogleCloudPrint
 
 ''' <summary>
 ''' Carries the printer to a pool thread that prints its released held jobs (ProcessThread) or
-''' its archived jobs marked for reprint (ReprintThread). The caller has set PrintProcessRunning.
+''' its archived jobs marked for reprint (ReprintThread). The caller has set PrintProcessRunning;
+''' EndRun clears it.
 ''' </summary>
 Public Class ProcessPrinterArgs
     Public wp As WindowsPrinter
@@ -11,7 +12,7 @@ Public Class ProcessPrinterArgs
         Try
             wp.PrintStoredJobs(wp.GetHeldJobs(True), False)
         Finally
-            wp.PrintProcessRunning = False
+            wp.EndRun()
         End Try
     End Sub
 
@@ -19,7 +20,7 @@ Public Class ProcessPrinterArgs
         Try
             wp.PrintStoredJobs(wp.GetArchivedDownloadedJobs(True), True)
         Finally
-            wp.PrintProcessRunning = False
+            wp.EndRun()
         End Try
     End Sub
 End Class

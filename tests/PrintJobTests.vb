@@ -380,6 +380,24 @@ Public Class PrintJobTests
         End Try
     End Sub
 
+    ' A job pushed while its printer prints another is printed right after it, with no poll.
+    <Fact>
+    Public Sub JobPushedWhilePrintingIsPrinted()
+        Dim Undo = Start()
+        Try
+            Dim Local = Printer("Windows")
+            Dim First = Submit(Local, WritePdf(20), "application/pdf")
+            Main.ProcessPrinter(Local.Id)
+            Assert.True(WaitFor(Function() Local.Status = "Printing"))
+            Dim Second = Submit(Local, WritePdf(1), "application/pdf")
+            Main.ProcessPrinter(Local.Id)
+            Assert.True(WaitFor(Function() Not Local.PrintProcessRunning AndAlso CloudJob(Second).Status = "DONE"), CloudJob(Second).Status)
+            Assert.Equal("DONE", CloudJob(First).Status)
+        Finally
+            Undo()
+        End Try
+    End Sub
+
     ' A monochrome job on the colour queue comes out black and white at the Monochrome Threshold:
     ' a dark gray page (under half) prints black.
     <Fact>

@@ -48,6 +48,7 @@ Namespace GoogleCloudPrint
         Public Held As Boolean
         Public CancelJob As Boolean
         Public PrintProcessRunning As Boolean
+        Public JobPushed As Boolean
         Public IsMSFax As Boolean
         Public IsScaled As Boolean
         Public GcpVersion As Integer = 2
@@ -159,10 +160,11 @@ Namespace GoogleCloudPrint
         ''' Fetches the printer's queued cloud jobs and prints them one by one, or keeps them as held
         ''' jobs while the printer is held. QuietPeriodAction (1 defer, 2 skip, 3 delete) applies in
         ''' a quiet hour, BlackListedUsersAction (1 skip, 2 delete) to jobs of listed owners.
-        ''' Runs on a pool thread; PrintProcessRunning is cleared at the end.
+        ''' Runs on a pool thread; EndRun clears PrintProcessRunning at the end.
         ''' </summary>
         Public Sub ProcessJobs(Optional ByVal State As Object = Nothing)
             If Tracing() Then MyTrace(TraceLevel.Info, Name, 0)
+            JobPushed = False
             If PrintingLowPriority Then Thread.CurrentThread.Priority = ThreadPriority.BelowNormal
             Try
                 If Suspended OrElse StopPrinting Then Return
@@ -213,7 +215,7 @@ Namespace GoogleCloudPrint
             Finally
                 SaveCounts()
                 CancelJob = False
-                PrintProcessRunning = False
+                EndRun()
                 SendStatus("printer" & CmdSep & Name & CurrentStatus, 0)
             End Try
         End Sub
@@ -227,9 +229,20 @@ Namespace GoogleCloudPrint
                 PrintStoredJobs(GetHeldJobs(False), False)
             Finally
                 SaveCounts()
-                PrintProcessRunning = False
+                EndRun()
                 SendStatus("printer" & CmdSep & Name & CurrentStatus, 0)
             End Try
+        End Sub
+
+        ''' <summary>
+        ''' Ends a run of the printer's thread. A job pushed while it ran (ProcessPrinter sets
+        ''' JobPushed) is fetched by a ProcessJobs run queued here.
+        ''' </summary>
+        Friend Sub EndRun()
+            SyncLock Me
+                PrintProcessRunning = JobPushed
+                If JobPushed Then ThreadPool.QueueUserWorkItem(New WaitCallback(AddressOf ProcessJobs))
+            End SyncLock
         End Sub
 
         ''' <summary>
